@@ -1,0 +1,24 @@
+Partial Class DragDropPersistingTreeView
+    Inherits System.Windows.Forms.TreeView
+
+#Region " Designer"
+#Region " Designer Supported Code "
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
+    End Sub
+#End Region
+#End Region
+
+End Class

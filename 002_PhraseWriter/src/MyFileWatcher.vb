@@ -1,0 +1,64 @@
+Imports System.IO
+
+Public Class MyFileWatcher
+    Public Sub New()
+        ' If the directory does not exist, do nothing.
+        If Not System.IO.Directory.Exists("C:\programme\eurosystems") Then
+            Return
+        End If
+
+        ' Create a new FileSystemWatcher and set its properties.
+        Dim watcher As New FileSystemWatcher
+        ' With the FileName filter, only exactly "eurocut" being created or renamed raises an
+        ' event. Content changes do not.
+        watcher.Path = "C:\programme\eurosystems"
+        ''' <summary>
+        ''' Es soll auf die Namensänderung geachtet werden
+        ''' </summary>
+        ''' <remarks></remarks>
+        watcher.NotifyFilter = NotifyFilters.FileName
+
+        ''' <summary>
+        ''' Es soll nur eine bestimmmte Datei beobachtet werden
+        ''' </summary>
+        ''' <remarks></remarks>
+        watcher.Filter = "eurocut"
+
+        ''' <summary>
+        ''' Die Eventhandler zufügen
+        ''' </summary>
+        ''' <remarks></remarks>
+        AddHandler watcher.Created, AddressOf OnChanged
+        ' The rename handler shows the same text as creation, so the user cannot tell the two
+        ' apart.
+        AddHandler watcher.Renamed, AddressOf OnRenamed
+
+        ''' <summary>
+        ''' Beobachtung einschalten
+        ''' </summary>
+        ''' <remarks></remarks>
+        watcher.EnableRaisingEvents = True
+    End Sub
+
+    ''' <summary>
+    ''' Sobald eine Datei erstellt wird, soll diese Methode ausgeführt werden
+    ''' </summary>
+    ''' <param name="source"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub OnChanged(ByVal source As Object, ByVal e As FileSystemEventArgs)
+        ' Specify what is done when a file is created.
+        MsgBox("Im Verzeichnis C:\programme\eurosystems wurde eine Datei mit dem Namen eurocut erstellt", MsgBoxStyle.SystemModal)
+    End Sub
+
+    ''' <summary>
+    ''' Sobald eine Umbenennung erkannt wird, soll diese Methode ausgeführt werden
+    ''' </summary>
+    ''' <param name="source"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub OnRenamed(ByVal source As Object, ByVal e As RenamedEventArgs)
+        ' Specify what is done when a file is renamed.
+        MsgBox("Im Verzeichnis C:\programme\eurosystems wurde eine Datei mit dem Namen eurocut erstellt", MsgBoxStyle.SystemModal)
+    End Sub
+End Class
