@@ -12,3 +12,103 @@ Public Class AppSettingsTests
         Assert.Equal("none", AppSettings.GetOption("absent", "none"))
     End Sub
 End Class
+
+Public Class ScriptingAndIniTests
+    <Fact>
+    Public Sub ScriptingCompilesAndRunsASnippet()
+        Dim errors As New List(Of String)
+        AddHandler ErrorLog.DllError, Sub(m) errors.Add(m)
+        Dim asm = Scripting.CreateAssemblyFromCode("Imports Microsoft.VisualBasic" & vbLf & "Public Class C" & vbLf & "Public Function F() As String" & vbLf & "Return UCase(""ok"") & New System.Drawing.Point(1, 2).X" & vbLf & "End Function" & vbLf & "End Class")
+        Assert.Equal("", String.Join(vbLf, errors))
+        Assert.Equal("OK1", CallByName(asm.CreateInstance("C"), "F", CallType.Method))
+    End Sub
+
+    <Fact>
+    Public Sub ScriptingReportsEachErrorAndReturnsNothing()
+        Dim errors As New List(Of String)
+        Dim handler As ErrorLog.DllErrorEventHandler = Sub(msg) errors.Add(msg)
+        AddHandler ErrorLog.DllError, handler
+        Try
+            Dim strFile As String = Path.Combine(NewFolder(), "broken.vb")
+            File.WriteAllText(strFile, "Public Class C" & vbLf & "Sub F()" & vbLf & "Dim x As Undefined1" & vbLf & "Dim y As Undefined2" & vbLf & "End Sub" & vbLf & "End Class")
+            Assert.Null(Scripting.CreateAssemblyFromFile(strFile))
+        Finally
+            RemoveHandler ErrorLog.DllError, handler
+        End Try
+        Assert.Equal(2, errors.Count)
+        Assert.Contains("Undefined2", errors(1))
+    End Sub
+
+    <Fact>
+    Public Sub IniValueIsReadWithOrWithoutCase()
+        Dim strFile As String = Path.Combine(NewFolder(), "lang.ini")
+        File.WriteAllText(strFile, "; comment" & vbCrLf & "[Other]" & vbCrLf & "Default=eng" & vbCrLf & "[Actual]" & vbCrLf & "Default = ger" & vbCrLf)
+        Assert.Equal("ger", New INI.IniFile(strFile, False).GetKey("actual", "DEFAULT").Value)
+        Assert.Null(New INI.IniFile(strFile, True).GetKey("actual", "DEFAULT"))
+        Assert.Equal("ger", New INI.IniFile(strFile, True).GetKey("Actual", "Default").Value)
+    End Sub
+End Class
+
+Public Class TreeAndLanguageTests
+    <Fact>
+    Public Sub TreeIsSavedLoadedAndNodesMove()
+        Dim strFile As String = Path.Combine(NewFolder(), "tree.xml")
+        Using tree As New DragDropPersistingTreeView
+            tree.Nodes.Add("A").Nodes.Add("A1").Tag = "text of A1"
+            tree.Nodes.Add("B") : tree.Nodes.Add("C")
+            tree.SaveToXml(strFile)
+        End Using
+        Using tree As New DragDropPersistingTreeView
+            tree.LoadFromXml(strFile)
+            Assert.Equal({"A", "B", "C"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.Equal("text of A1", tree.Nodes(0).Nodes(0).Tag)
+            tree.SelectedNode = tree.Nodes(2)
+            tree.MoveNodeUp()
+            Assert.Equal({"A", "C", "B"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            tree.SelectedNode = tree.Nodes(0)
+            tree.MoveNodeUp()
+            Assert.Equal({"C", "B", "A"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            tree.MoveNodeDown()
+            Assert.Equal({"A", "C", "B"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChangeLanguageAppliesResourcesToCaptions()
+        Dim dir As String = NewFolder()
+        Using w As New Resources.ResourceWriter(Path.Combine(dir, "Probe.resources"))
+            w.AddResource("frmProbe.text", "Probe form")
+            w.AddResource("CMDOK.text", "Okay")
+            w.AddResource("mnuFile.text", "File")
+            w.AddResource("cmdEmpty.text", "")
+        End Using
+        Using frm As New Form With {.Name = "frmProbe", .Text = "Test"}
+            Dim panel As New Panel
+            panel.Controls.Add(New Button With {.Name = "cmdOK", .Text = "OK"})
+            panel.Controls.Add(New Button With {.Name = "cmdEmpty", .Text = "kept"})
+            frm.Controls.Add(panel)
+            frm.Menu = New MainMenu({New UltimateMenuItem("Datei", "mnuFile", Nothing, Nothing, Shortcut.None)})
+            Dim cl As New ChangeLanguage(Resources.ResourceManager.CreateFileBasedResourceManager("Probe", dir, Nothing), frm)
+            cl.NewLanguage()
+            Assert.Equal("Probe form", frm.Text)
+            Assert.Equal("Okay", Ctl(Of Button)(frm, "cmdOK").Text)
+            Assert.Equal("kept", Ctl(Of Button)(frm, "cmdEmpty").Text)
+            Assert.Equal("File", frm.Menu.MenuItems(0).Text)
+            Assert.Equal("fallback", cl.SearchResString("absent", "fallback"))
+        End Using
+    End Sub
+End Class
+
+Public Class HotKeyTests
+    <Fact>
+    Public Sub HotKeyIsRegisteredOnceOnly()
+        Using frm As New HotKey.HotKeys
+            frm.HotKeys.Add(New HotKey.HotKey("first", Keys.F9, HotKey.HotKey.HotKeyModifiers.Control Or HotKey.HotKey.HotKeyModifiers.Alt))
+            Assert.Equal(1, frm.HotKeys.Count)
+            Assert.Throws(Of HotKey.HotKeyAddException)(Sub() frm.HotKeys.Add(New HotKey.HotKey("again", Keys.F9, HotKey.HotKey.HotKeyModifiers.Control Or HotKey.HotKey.HotKeyModifiers.Alt)))
+            frm.HotKeys.Clear()
+            frm.HotKeys.Add(New HotKey.HotKey("after clear", Keys.F9, HotKey.HotKey.HotKeyModifiers.Control Or HotKey.HotKey.HotKeyModifiers.Alt))
+            frm.HotKeys.Clear()
+        End Using
+    End Sub
+End Class

@@ -42,16 +42,21 @@ Public Class classFTP
             If Not strBaseUri.EndsWith("/") Then strBaseUri &= "/"
             myCredentials = New NetworkCredential(strUser, strPassword)
             colFiles = New Collection
-            Dim strNames As String()
-            Using response As FtpWebResponse = CType(CreateRequest("", WebRequestMethods.Ftp.ListDirectory).GetResponse(), FtpWebResponse)
+            Dim strLines As String()
+            Using response As FtpWebResponse = CType(CreateRequest("", WebRequestMethods.Ftp.ListDirectoryDetails).GetResponse(), FtpWebResponse)
                 Using reader As New StreamReader(response.GetResponseStream())
-                    strNames = reader.ReadToEnd().Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+                    strLines = reader.ReadToEnd().Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
                 End Using
             End Using
-            For Each strName As String In strNames
-                ' SIZE answers only for files, so folders are left out of the listing.
-                Dim lngSize As Long = GetFileSize(Path.GetFileName(strName))
-                If lngSize >= 0 Then colFiles.Add(New classFileAttb With {.Filename = Path.GetFileName(strName), .Size = lngSize})
+            For Each strLine As String In strLines
+                ' Unix listing: "-rw-r--r-- 1 user group 6 Dec 15 07:10 a.txt", DOS listing:
+                ' "12-15-26 07:10AM 6 a.txt"; folders ("d...", "<DIR>") are left out.
+                Dim strFields As String() = strLine.Split(New Char() {" "c}, If(Char.IsDigit(strLine(0)), 4, 9), StringSplitOptions.RemoveEmptyEntries)
+                If strFields.Length = 9 AndAlso strLine.StartsWith("-") Then
+                    colFiles.Add(New classFileAttb With {.Filename = strFields(8), .Size = CLng(strFields(4))})
+                ElseIf strFields.Length = 4 AndAlso IsNumeric(strFields(2)) Then
+                    colFiles.Add(New classFileAttb With {.Filename = strFields(3), .Size = CLng(strFields(2))})
+                End If
             Next
             bConnected = True
         Catch ex As Exception
@@ -68,7 +73,10 @@ Public Class classFTP
 
     Public Sub DownloadFile(ByVal strRemoteFile As String, ByVal strLocalFile As String, ByVal intTimeout As Integer)
         Try
-            Dim intSize As Integer = CInt(GetFileSize(strRemoteFile))
+            Dim intSize As Integer = -1
+            For Each f As classFileAttb In colFiles
+                If f.Filename = strRemoteFile Then intSize = CInt(f.Size)
+            Next
             Dim request As FtpWebRequest = CreateRequest(strRemoteFile, WebRequestMethods.Ftp.DownloadFile)
             request.Timeout = intTimeout
             Using response As WebResponse = request.GetResponse(), source As Stream = response.GetResponseStream(), target As New FileStream(strLocalFile, FileMode.Create)
@@ -93,8 +101,8 @@ Public Class classFTP
     End Sub
 
     ''' <summary>
-    ''' Moves the bytes in blocks and reports each; the last report holds the whole size. A set
-    ''' Cancel stops before the next block.
+    ''' Moves the bytes in blocks and reports each; the last report holds the whole size. A size
+    ''' that is not known (-1) is reported at the end only. A set Cancel stops before the next block.
     ''' </summary>
     Private Sub Copy(ByVal source As Stream, ByVal target As Stream, ByVal strName As String, ByVal intSize As Integer, ByVal bDownload As Boolean)
         Dim buffer(8191) As Byte
@@ -103,33 +111,22 @@ Public Class classFTP
         While intRead > 0 AndAlso Not Cancel
             target.Write(buffer, 0, intRead)
             intDone += intRead
-            Report(strName, Math.Min(intDone, intSize - 1), intSize, bDownload)
+            If intSize > 0 Then Report(strName, Math.Min(intDone, intSize - 1), intSize, bDownload)
             intRead = source.Read(buffer, 0, buffer.Length)
         End While
         If Not Cancel Then
             target.Close()
-            Report(strName, intSize, intSize, bDownload)
+            Report(strName, intDone, intDone, bDownload)
         End If
     End Sub
 
     Private Sub Report(ByVal strName As String, ByVal intDone As Integer, ByVal intSize As Integer, ByVal bDownload As Boolean)
-        If intDone < 0 Then Exit Sub
         If bDownload Then
             RaiseEvent DownloadProgress(strName, intDone, intSize)
         Else
             RaiseEvent UploadProgress(strName, intDone, intSize)
         End If
     End Sub
-
-    Private Function GetFileSize(ByVal strName As String) As Long
-        Try
-            Using response As FtpWebResponse = CType(CreateRequest(strName, WebRequestMethods.Ftp.GetFileSize).GetResponse(), FtpWebResponse)
-                Return response.ContentLength
-            End Using
-        Catch ex As WebException
-            Return -1
-        End Try
-    End Function
 
     Private Function CreateRequest(ByVal strName As String, ByVal strMethod As String) As FtpWebRequest
         Dim request As FtpWebRequest = CType(WebRequest.Create(strBaseUri & strName), FtpWebRequest)

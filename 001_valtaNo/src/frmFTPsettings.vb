@@ -152,6 +152,8 @@ Public Class frmFTPSettings
         End If
     End Sub
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        ' Mono validates every box on Close, which would write the plain password back over the saved one.
+        Me.BindingContext(dsFtpFav, "fav").SuspendBinding()
         SaveFav()
         Me.Close()
     End Sub

@@ -1,0 +1,55 @@
+Imports System.Net
+Imports System.Net.Sockets
+
+Module Helpers
+    ''' <summary>The control of that name on the form, at any depth.</summary>
+    Function Ctl(Of T As Control)(ByVal frm As Control, ByVal name As String) As T
+        Return CType(frm.Controls.Find(name, True)(0), T)
+    End Function
+
+    Function NewFolder() As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Return dir
+    End Function
+
+    Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Return port
+    End Function
+
+    ''' <summary>Starts a server process and waits until it takes connections on the port.</summary>
+    Function StartServer(ByVal file As String, ByVal args As String, ByVal port As Integer) As Process
+        Dim p As Process = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})
+        p.BeginErrorReadLine() : p.BeginOutputReadLine()
+        For i As Integer = 1 To 100
+            Try
+                Using c As New TcpClient("127.0.0.1", port)
+                    Return p
+                End Using
+            Catch ex As SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Throw New TimeoutException(file & " " & args)
+    End Function
+End Module
+
+''' <summary>A local FTP server (pyftpdlib) on 127.0.0.1 with user "tester", password "secret".</summary>
+Public Class FtpServer
+    Implements IDisposable
+    Public ReadOnly Root As String = NewFolder()
+    Public ReadOnly Port As Integer = FreePort()
+    Private ReadOnly server As Process
+
+    Public Sub New()
+        server = StartServer("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & Port & " -d " & Root & " -u tester -P secret -w", Port)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not server.HasExited Then server.Kill()
+    End Sub
+End Class
