@@ -57,35 +57,13 @@ Public Class BalloonToolTip
 #End Region
 
     Public Shared Sub NotifyBalloon(ByRef ntfyIcon As NotifyIcon, ByVal Title As String, ByVal Info As String, ByVal Type As BalloonToolTip.BalloonMessageType, ByVal Timeout As Integer)
-        Dim fi As System.Reflection.FieldInfo
-        Dim objType As Type
-        Dim phWnd As IntPtr
-        Dim lngID As Integer
-        Dim sndTray As NOTIFYICONDATA
-
-
-        objType = GetType(NotifyIcon)
-        fi = objType.GetField("window", _
-              System.Reflection.BindingFlags.Instance Or _
-              System.Reflection.BindingFlags.NonPublic)
-        phWnd = CType(CType(fi.GetValue(ntfyIcon), _
-              System.Windows.Forms.NativeWindow).Handle, IntPtr)
-
-        fi = objType.GetField("id", _
-        System.Reflection.BindingFlags.Instance Or _
-        System.Reflection.BindingFlags.NonPublic)
-        lngID = CType(fi.GetValue(ntfyIcon), Integer)
-
-        With sndTray
-            .cbSize = 0 : .dwInfoFlags = 0 : .dwState = 0
-            .dwStateMask = 0 : .hIcon = IntPtr.Zero : .szTip = ""
-            .uCallbackMessage = New IntPtr(&H200) : .szInfoTitle = Title
-            .uTimeout = Timeout : .hwnd = phWnd : .uID = lngID
-            .dwInfoFlags = Type : .uTimeout = 5 : .szInfo = Info
-            .uFlags = NIF_INFO : .cbSize = Marshal.SizeOf(sndTray)
-        End With
-
-        Dim XcalR As Integer = Shell_NotifyIconA(NIM_MODIFY, sndTray)
+        ' NotifyIcon shows the balloon itself (BalloonMessageType's values are ToolTipIcon's); empty
+        ' texts take it away by showing the icon anew.
+        If Title = "" AndAlso Info = "" Then
+            If ntfyIcon.Visible Then ntfyIcon.Visible = False : ntfyIcon.Visible = True
+        Else
+            ntfyIcon.ShowBalloonTip(Math.Max(Timeout, 5) * 1000, Title, Info, CType(Type, ToolTipIcon))
+        End If
     End Sub
 
 End Class

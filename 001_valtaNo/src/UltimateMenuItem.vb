@@ -83,6 +83,15 @@ Public Class UltimateMenuItem
         Me.OwnerDraw = True
     End Sub
 
+    ''' <summary>
+    ''' MergeMenu merges clones, so a clone keeps its type, name and image.
+    ''' </summary>
+    Public Overrides Function CloneMenu() As MenuItem
+        Dim item As New UltimateMenuItem(Me.Text, Me.Name, Me.Image, Nothing, Me.Shortcut)
+        item.CloneMenu(Me)
+        Return item
+    End Function
+
     Private ReadOnly Property IsTopLevel() As Boolean
         Get
             Return TypeOf Me.Parent Is MainMenu

@@ -33,6 +33,7 @@ Public Class Form1
     Dim nCurrentNode As TreeNode
     Dim bCloseApp As Boolean = False
     Dim bMenuFromNotifyIcon As Boolean = False
+    Dim bLoaded As Boolean = False
     Dim MsgActivate As Integer
     Dim MyMessageQueue As New MessageQueue()
     Dim ptLastLocation As Point
@@ -108,7 +109,8 @@ Public Class Form1
         Dim blnNew As Boolean
         Dim m As New System.Threading.Mutex(True, _
           "{371157DE-088C-46d7-BE6F-0C3E100FC2B3}", blnNew)
-        If Not blnNew Then
+        ' Mono's named mutex is not seen by other processes, so a running window counts too.
+        If Not blnNew OrElse Win32API.Funktionen.FindWindow(Nothing, "PhraseWriter") <> IntPtr.Zero Then
             ' Index 0 is the program path, so only a real "minimize" argument matches. An instance
             ' started that way exits without bringing the first window forward.
             If Array.IndexOf(Environment.GetCommandLineArgs, "minimize") <= 0 Then
@@ -283,6 +285,9 @@ Public Class Form1
         '** Das "Load" Form Ereignis.
         '**************************************************************************
 
+        ' Mono raises Load again whenever the window is recreated (ShowInTaskbar); it runs once.
+        If bLoaded Then Exit Sub
+        bLoaded = True
         Dim strArgs As String
         Dim arrArgs As String() = Environment.GetCommandLineArgs()
         ' A "minimize" argument starts the program hidden in the tray.
@@ -290,6 +295,8 @@ Public Class Form1
             For Each strArgs In arrArgs
                 If strArgs.ToLower = "minimize" Then
                     HideWindow()
+                    ' Without a compositor Opacity 0 does not hide the form, so it is hidden once shown.
+                    Me.BeginInvoke(New MethodInvoker(AddressOf Me.Hide))
                 End If
             Next strArgs
         End If
@@ -416,9 +423,9 @@ Public Class Form1
 
             Dim Screen As Screen
             For Each Screen In Screen.AllScreens
-                ' Compares the first 12 characters of the device name, the length of
+                ' Compares at most the first 12 characters of the device name, the length of
                 ' "\\.\DISPLAY1", which is also how WriteconfigValues stores it.
-                If Screen.DeviceName.Substring(0, 12) = AppSettings.GetOption("Monitor", "\\.\DISPLAY1") Then
+                If Strings.Left(Screen.DeviceName, 12) = AppSettings.GetOption("Monitor", "\\.\DISPLAY1") Then
                     ' Right and bottom edges of the matched monitor's working area. If the stored
                     ' monitor is gone, both stay 0 and the window moves to 10,10. Only overflow to
                     ' the right and bottom is corrected.
@@ -448,7 +455,7 @@ Public Class Form1
 
             AppSettings.SetOption("AppLocation", Me.Location)
             AppSettings.SetOption("AppSize", Me.Size)
-            AppSettings.SetOption("Monitor", Screen.FromControl(Me).DeviceName.Substring(0, 12))
+            AppSettings.SetOption("Monitor", Strings.Left(Screen.FromControl(Me).DeviceName, 12))
             AppSettings.SetOption("SplitPosition", Splitter2.SplitPosition)
             AppSettings.SetOption("SplitPosition1", Splitter1.SplitPosition)
         End If
