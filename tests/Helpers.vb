@@ -53,3 +53,18 @@ Public Class FtpServer
         If Not server.HasExited Then server.Kill()
     End Sub
 End Class
+
+Module Reflect
+    ''' <summary>Calls a private method of the program's own class, as its event handlers do.</summary>
+    Function Invoke(ByVal target As Object, ByVal name As String, ParamArray args As Object()) As Object
+        Return target.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(target, args)
+    End Function
+
+    ''' <summary>A private field, or a WithEvents field (a property in VB).</summary>
+    Function Field(ByVal target As Object, ByVal name As String) As Object
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim f = target.GetType().GetField(name, flags)
+        If f IsNot Nothing Then Return f.GetValue(target)
+        Return target.GetType().GetProperty(name, flags).GetValue(target, Nothing)
+    End Function
+End Module

@@ -31,7 +31,8 @@ Public Class Form2
         End Try
         Dim data As New DataObject
         If CBool(AppSettings.GetOption("bFormattedTxt", "True")) Then data.SetData(DataFormats.Rtf, rb.Rtf)
-        data.SetData(DataFormats.UnicodeText, rb.Text)
+        ' Mono's RichTextBox ends the text of every RTF with a line feed; Windows' does not.
+        data.SetData(DataFormats.UnicodeText, If(rb.Text.EndsWith(vbLf), rb.Text.Remove(rb.Text.Length - 1), rb.Text))
         Clipboard.SetDataObject(data, True)
         SendCtrlKey(Keys.V)
     End Sub
