@@ -50,9 +50,10 @@ Public Class PhraseWriterTests
             frm2.ForegroundWindow = target.Handle.ToInt32()
             Dim rb As New RichTextBox With {.Text = "Hello phrase"}
             frm2.InsertText(rb.Rtf)
-            For i As Integer = 1 To 20
+            For i As Integer = 1 To 150
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
+                If box.Text <> "" Then Exit For
             Next
             Assert.Equal("Hello phrase", box.Text)
             Assert.True(Clipboard.ContainsData(DataFormats.Rtf))

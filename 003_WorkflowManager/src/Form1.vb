@@ -113,7 +113,7 @@ Public Class Form1
 
     Dim MsgAlmebexClosed As Integer = RegisterWindowMessage("ALMEBEX_CLOSE_MSG")
     Dim AlmebexFiles As New System.Collections.ArrayList
-    Private strProfilesPath As String = Application.StartupPath & "\WorkflowManager\profiles"
+    Private strProfilesPath As String = System.IO.Path.Combine(Application.StartupPath, "WorkflowManager", "profiles")
 
     Private Enum DisplayType
         None = 0
@@ -738,7 +738,7 @@ Continue2:
 
     Public Sub GetFiles(ByVal Path As String, ByVal Filter As String)
         Dim myFiles As String = ""
-        Dim myPath As String = System.Windows.Forms.Application.StartupPath & "\WorkflowManager\" & Path
+        Dim myPath As String = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "WorkflowManager", Path)
 
         If System.IO.Directory.Exists(myPath) Then
             Dim myEnum As IEnumerator = New IO.DirectoryInfo(myPath).GetFiles(Filter).GetEnumerator()
@@ -765,7 +765,7 @@ Continue2:
     End Sub
 
     Public Sub GetPalette(ByVal Profile As String)
-        Dim sPath As String = strProfilesPath & "\" & Profile
+        Dim sPath As String = System.IO.Path.Combine(strProfilesPath, Profile)
         InitPalMenue(sPath)
         ctxPal.Show(Me, PointToClient(New Point(Form1.MousePosition.X, Form1.MousePosition.Y)))
     End Sub

@@ -1,0 +1,125 @@
+Imports WorkflowManager
+
+''' <summary>
+''' Form1 is created but not shown, so Load and its dongle check do not run; the page is driven
+''' through its browser stand-in. GetEc6Window, which ends each navigation, stops at Mono's
+''' ReleaseComObject, as the start does.
+''' </summary>
+Public Class WorkflowManagerTests
+    Implements IDisposable
+    Private ReadOnly frm As New WorkflowManager.Form1
+    Private ReadOnly output As New StringWriter
+    Private ReadOnly stdout As TextWriter = Console.Out
+    Private ReadOnly root As String = Path.Combine(Application.StartupPath, "WorkflowManager")
+
+    Public Sub New()
+        Console.SetOut(output)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Console.SetOut(stdout)
+        frm.Dispose()
+    End Sub
+
+    Private Sub Load(ByVal body As String)
+        Dim dir As String = NewFolder()
+        File.WriteAllText(Path.Combine(dir, "WorkflowManager.html"), "<html><head></head>" & body & "<a>x</a></body></html>")
+        Dim browser As AxSHDocVw.AxWebBrowser = CType(Field(frm, "WebBrowser"), AxSHDocVw.AxWebBrowser)
+        Assert.Throws(Of ArgumentException)(Sub() browser.Navigate(dir & "\WorkflowManager.html"))
+    End Sub
+
+    Private Function Page(ByVal request As String) As String
+        output.GetStringBuilder().Clear()
+        Dim browser As AxSHDocVw.AxWebBrowser = CType(Field(frm, "WebBrowser"), AxSHDocVw.AxWebBrowser)
+        CType(browser.Document, mshtml.HTMLDocument).parentWindow.status = request
+        Return output.ToString().Trim()
+    End Function
+
+    ''' <summary>
+    ''' Puts the pointer at 100,100, where the form shows its menu, and clicks the menu's item of
+    ''' that index (20 pixels an item) once it is open.
+    ''' </summary>
+    Private Sub ClickWhenShown(ByVal index As Integer)
+        Process.Start("xdotool", "mousemove 100 100").WaitForExit()
+        Dim t As New Threading.Thread(Sub()
+                                          Threading.Thread.Sleep(700)
+                                          Process.Start("xdotool", "mousemove 130 " & (110 + index * 20) & " click 1").WaitForExit()
+                                      End Sub)
+        t.Start()
+    End Sub
+
+    <Fact>
+    Public Sub BodyAttributesLayOutTheWindow()
+        Load("<body setparent=""2"" width=""500"" height=""300"" top=""20"" left=""30"" opacity=""80"" transbgcolor=""1,2,3"" splitterpos=""40"" skinposition=""1"">")
+        Assert.Equal(New Rectangle(30, 20, 500, 300), frm.Bounds)
+        Assert.Equal(0.8, frm.Opacity, 2)
+        Assert.Equal(Color.FromArgb(255, 1, 2, 3), frm.TransparencyKey)
+        Assert.Equal(DockStyle.Left, CType(Field(frm, "Panel1"), Panel).Dock)
+        Assert.NotEqual(FormBorderStyle.None, frm.FormBorderStyle)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutParentTheWindowHasNoBorderAndNoSkin()
+        Load("<body setparent=""1"" opacity=""50"">")
+        Assert.Equal(FormBorderStyle.None, frm.FormBorderStyle)
+        Assert.False(CType(Field(frm, "Splitter1"), Splitter).Visible)
+        Assert.Equal(1.0, frm.Opacity, 2)
+    End Sub
+
+    <Fact>
+    Public Sub PageCallsAnswerThroughItsScript()
+        Load("<body setparent=""2"">")
+        Assert.Equal("if ((typeof GetProgramVersionReturn) != 'undefined') GetProgramVersionReturn('" & Application.ProductVersion & "');", Page("callfnct(GetProgramVersion;)"))
+        frm.BackColor = Color.FromArgb(10, 20, 30)
+        Assert.Equal("if ((typeof GetBackColorReturn) != 'undefined') GetBackColorReturn('10,20,30');", Page("callfnct(GetBackColor;)"))
+        Page("callfnct(SetOpacity;40)")
+        Assert.Equal(0.4, frm.Opacity, 2)
+        Page("callfnct(SetSplitterPos;55)")
+        Assert.Equal(55, CType(Field(frm, "Splitter1"), Splitter).SplitPosition)
+        Assert.Equal("", Page("no call"))
+    End Sub
+
+    <Fact>
+    Public Sub GetFilesListsTheFolderByFilter()
+        Dim dir As String = Path.Combine(root, "files" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "a.html"), "")
+        File.WriteAllText(Path.Combine(dir, "b.html"), "")
+        File.WriteAllText(Path.Combine(dir, "c.txt"), "")
+        Load("<body>")
+        Dim script As String = Page("callfnct(GetFiles;" & Path.GetFileName(dir) & ",*.html)")
+        Assert.Matches("GetFilesReturn\('(a\.html:b\.html|b\.html:a\.html)'\);$", script)
+        Assert.EndsWith("GetFilesReturn('');", Page("callfnct(GetFiles;missing,*.html)"))
+    End Sub
+
+    <Fact>
+    Public Sub DrawMenuShowsItemsAndHandsTheTagBack()
+        Load("<body>")
+        Dim menu As ContextMenu = CType(Field(frm, "ctxWorkflow"), ContextMenu)
+        ClickWhenShown(1)
+        Dim script As String = Page("callfnct(DrawMenu;Cut:cut.html&Print:print.html&Plain)")
+        Assert.Equal({"Cut", "Print", "Plain"}, menu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
+        Assert.Equal({"cut.html", "print.html", "Plain"}, menu.MenuItems.Cast(Of MenuItem).Select(Function(m) CStr(m.Tag)))
+        Assert.Equal("if ((typeof DrawMenuReturn) != 'undefined') DrawMenuReturn('print.html');", script)
+    End Sub
+
+    <Fact>
+    Public Sub ProfilesAndPalettesBecomeMenus()
+        Dim profiles As String = Path.Combine(root, "profiles")
+        Dim profile As String = Path.Combine(profiles, "Shop")
+        Directory.CreateDirectory(Path.Combine(profile, "Colours"))
+        File.WriteAllText(Path.Combine(profile, "start.html"), "")
+        File.WriteAllText(Path.Combine(profile, "Colours", "red.pal"), "")
+        File.WriteAllText(Path.Combine(profile, "plain.pal"), "")
+        Load("<body>")
+        ClickWhenShown(0)
+        Assert.Equal("if ((typeof GetProfilesReturn) != 'undefined') GetProfilesReturn('Shop\\<start.html>');", Page("callfnct(GetProfiles;)"))
+        Dim pal As ContextMenu = CType(Field(frm, "ctxPal"), ContextMenu)
+        ClickWhenShown(1)
+        Dim script As String = Page("callfnct(GetPalette;Shop)")
+        Assert.Equal({"Colours", "plain"}, pal.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
+        Assert.Equal({"red"}, pal.MenuItems(0).MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
+        Assert.Equal(Path.Combine(profile, "Colours", "red.pal"), pal.MenuItems(0).MenuItems(0).Tag)
+        Assert.Equal("if ((typeof GetPaletteReturn) != 'undefined') GetPaletteReturn('Shop/plain.pal');", script)
+    End Sub
+End Class
