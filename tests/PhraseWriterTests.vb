@@ -45,8 +45,11 @@ Public Class PhraseWriterTests
         Using target As New Form With {.Text = "InsertTarget"}, box As New TextBox With {.Dock = DockStyle.Fill}, frm2 As New Form2
             target.Controls.Add(box)
             target.Show()
+            For i As Integer = 1 To 25
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Next
             box.Focus()
-            Application.DoEvents()
             frm2.ForegroundWindow = target.Handle.ToInt32()
             Dim rb As New RichTextBox With {.Text = "Hello phrase"}
             frm2.InsertText(rb.Rtf)

@@ -36,17 +36,27 @@ Public Class WorkflowManagerTests
     End Function
 
     ''' <summary>
-    ''' Puts the pointer at 100,100, where the form shows its menu, and clicks the menu's item of
-    ''' that index (20 pixels an item) once it is open.
+    ''' Calls the page with the pointer at 100,100, where the form shows its menu, and clicks the
+    ''' menu's item of that index (20 pixels an item) until the menu has closed.
     ''' </summary>
-    Private Sub ClickWhenShown(ByVal index As Integer)
+    Private Function PageWithMenuClick(ByVal request As String, ByVal index As Integer) As String
         Process.Start("xdotool", "mousemove 100 100").WaitForExit()
+        Dim done As Boolean = False
         Dim t As New Threading.Thread(Sub()
-                                          Threading.Thread.Sleep(700)
-                                          Process.Start("xdotool", "mousemove 130 " & (110 + index * 20) & " click 1").WaitForExit()
+                                          For i As Integer = 1 To 30
+                                              Threading.Thread.Sleep(400)
+                                              If done Then Exit For
+                                              Process.Start("xdotool", "mousemove 130 " & (110 + index * 20) & " click 1").WaitForExit()
+                                          Next
                                       End Sub)
         t.Start()
-    End Sub
+        Try
+            Return Page(request)
+        Finally
+            done = True
+            t.Join()
+        End Try
+    End Function
 
     <Fact>
     Public Sub BodyAttributesLayOutTheWindow()
@@ -96,8 +106,7 @@ Public Class WorkflowManagerTests
     Public Sub DrawMenuShowsItemsAndHandsTheTagBack()
         Load("<body>")
         Dim menu As ContextMenu = CType(Field(frm, "ctxWorkflow"), ContextMenu)
-        ClickWhenShown(1)
-        Dim script As String = Page("callfnct(DrawMenu;Cut:cut.html&Print:print.html&Plain)")
+        Dim script As String = PageWithMenuClick("callfnct(DrawMenu;Cut:cut.html&Print:print.html&Plain)", 1)
         Assert.Equal({"Cut", "Print", "Plain"}, menu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
         Assert.Equal({"cut.html", "print.html", "Plain"}, menu.MenuItems.Cast(Of MenuItem).Select(Function(m) CStr(m.Tag)))
         Assert.Equal("if ((typeof DrawMenuReturn) != 'undefined') DrawMenuReturn('print.html');", script)
@@ -112,11 +121,9 @@ Public Class WorkflowManagerTests
         File.WriteAllText(Path.Combine(profile, "Colours", "red.pal"), "")
         File.WriteAllText(Path.Combine(profile, "plain.pal"), "")
         Load("<body>")
-        ClickWhenShown(0)
-        Assert.Equal("if ((typeof GetProfilesReturn) != 'undefined') GetProfilesReturn('Shop\\<start.html>');", Page("callfnct(GetProfiles;)"))
+        Assert.Equal("if ((typeof GetProfilesReturn) != 'undefined') GetProfilesReturn('Shop\\<start.html>');", PageWithMenuClick("callfnct(GetProfiles;)", 0))
         Dim pal As ContextMenu = CType(Field(frm, "ctxPal"), ContextMenu)
-        ClickWhenShown(1)
-        Dim script As String = Page("callfnct(GetPalette;Shop)")
+        Dim script As String = PageWithMenuClick("callfnct(GetPalette;Shop)", 1)
         Assert.Equal({"Colours", "plain"}, pal.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
         Assert.Equal({"red"}, pal.MenuItems(0).MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
         Assert.Equal(Path.Combine(profile, "Colours", "red.pal"), pal.MenuItems(0).MenuItems(0).Tag)
