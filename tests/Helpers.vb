@@ -21,6 +21,44 @@ Module Helpers
         Return port
     End Function
 
+    ''' <summary>
+    ''' Runs the call while another thread runs xdotool with the arguments every 400 ms, as a user
+    ''' answers the dialog or menu that the call opens, until the call returns.
+    ''' </summary>
+    Function WithUser(Of T)(ByVal xdotool As String, ByVal action As Func(Of T)) As T
+        Dim done As Boolean = False
+        Dim user As New Threading.Thread(Sub()
+                                             For i As Integer = 1 To 30
+                                                 Threading.Thread.Sleep(400)
+                                                 If done Then Exit For
+                                                 Process.Start("xdotool", xdotool).WaitForExit()
+                                             Next
+                                         End Sub)
+        user.Start()
+        Try
+            Return action()
+        Finally
+            done = True
+            user.Join()
+        End Try
+    End Function
+
+    ''' <summary>Runs the call and closes each message box it shows, as a user pressing OK.</summary>
+    Function ClosingMessageBoxes(Of T)(ByVal action As Func(Of T)) As T
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If f.GetType().Name.Contains("MessageBox") Then f.Close()
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            Return action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Function
+
     ''' <summary>Starts a server process and waits until it takes connections on the port.</summary>
     Function StartServer(ByVal file As String, ByVal args As String, ByVal port As Integer) As Process
         Dim p As Process = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})

@@ -41,21 +41,7 @@ Public Class WorkflowManagerTests
     ''' </summary>
     Private Function PageWithMenuClick(ByVal request As String, ByVal index As Integer) As String
         Process.Start("xdotool", "mousemove 100 100").WaitForExit()
-        Dim done As Boolean = False
-        Dim t As New Threading.Thread(Sub()
-                                          For i As Integer = 1 To 30
-                                              Threading.Thread.Sleep(400)
-                                              If done Then Exit For
-                                              Process.Start("xdotool", "mousemove 130 " & (110 + index * 20) & " click 1").WaitForExit()
-                                          Next
-                                      End Sub)
-        t.Start()
-        Try
-            Return Page(request)
-        Finally
-            done = True
-            t.Join()
-        End Try
+        Return WithUser("mousemove 130 " & (110 + index * 20) & " click 1", Function() Page(request))
     End Function
 
     <Fact>

@@ -10,8 +10,8 @@ Public Class Link
 
             shell = New Shell32.Shell
             Dim s As StreamWriter = New StreamWriter(LinkFile)
-            Dim Pfad As String = Left$(LinkFile, InStrRev(LinkFile, "\", , CompareMethod.Binary) - 1)
-            Dim Name As String = Mid$(LinkFile, InStrRev(LinkFile, "\", , CompareMethod.Binary) + 1)
+            Dim Pfad As String = Path.GetDirectoryName(LinkFile)
+            Dim Name As String = Path.GetFileName(LinkFile)
             s.Close()
             dstOrdner = shell.NameSpace(Pfad)
             Link = CType(dstOrdner.Items.Item(Name).GetLink, ShellLinkObject)

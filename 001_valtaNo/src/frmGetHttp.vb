@@ -73,8 +73,8 @@ Public Class frmgethttp
             Case DialogResult.OK
                 sSaveFileName = sDlg.FileName
                 arrhttp = sSaveFileName.Split("\")
-                FirstName = arrhttp(arrhttp.GetUpperBound(0))
-                Folder = sSaveFileName.Substring(0, sSaveFileName.LastIndexOfAny("\"))
+                FirstName = Path.GetFileName(sSaveFileName)
+                Folder = Path.GetDirectoryName(sSaveFileName)
                 System.Windows.Forms.Application.DoEvents()
                 ' The button stays disabled during the transfer so DoEvents cannot start a second,
                 ' nested download.

@@ -1,0 +1,159 @@
+Public Class LibraryDialogTests
+    Implements IClassFixture(Of FtpServer)
+    Private ReadOnly server As FtpServer
+
+    Public Sub New(ByVal server As FtpServer)
+        Me.server = server
+    End Sub
+
+    <Fact>
+    Public Sub HttpDownloadSavesTheUrlToTheFile()
+        Dim served As String = NewFolder()
+        File.WriteAllText(Path.Combine(served, "feed.xml"), "<feed>" & New String("x"c, 5000) & "</feed>")
+        Dim port As Integer = FreePort()
+        Dim http As Process = StartServer("/usr/bin/python3", "-m http.server " & port & " --bind 127.0.0.1 --directory " & served, port)
+        Try
+            Dim target As String = Path.Combine(NewFolder(), "saved.xml")
+            Using frm As New frmgethttp
+                frm.Show()
+                Ctl(Of ComboBox)(frm, "CBoxUrl").Text = "http://127.0.0.1:" & port & "/feed.xml"
+                Assert.True(Ctl(Of Button)(frm, "cmdDownload").Enabled)
+                ' The save dialog of HttpDownload is answered by hand (see the issue); its download runs here.
+                Assert.True(CBool(Invoke(frm, "DownloadItem", "http://127.0.0.1:" & port & "/feed.xml", "saved.xml", Path.GetDirectoryName(target))))
+                Assert.False(ClosingMessageBoxes(Function() CBool(Invoke(frm, "DownloadItem", "http://127.0.0.1:" & port & "/missing.xml", "x.xml", Path.GetDirectoryName(target)))))
+            End Using
+            Assert.Equal(File.ReadAllText(Path.Combine(served, "feed.xml")), File.ReadAllText(target))
+        Finally
+            http.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HttpFavouritesAreSavedOnOk()
+        Dim favFile As String = Path.Combine(Application.StartupPath, "httpfav.cfg")
+        File.Delete(favFile)
+        Using frm As New frmhttpfav
+            frm.Show()
+            Dim table As DataTable = CType(Ctl(Of DataGrid)(frm, "DataGrid1").DataSource, DataTable)
+            table.Rows.Add("Local feed", "http://127.0.0.1/feed.xml")
+            Ctl(Of Button)(frm, "cmdOK").PerformClick()
+        End Using
+        Dim ds As New DataSet
+        ds.ReadXml(favFile)
+        Assert.Equal("http://127.0.0.1/feed.xml", ds.Tables("fav").Rows(0)("URL"))
+        Using frm As New frmgethttp
+            frm.Show()
+            Assert.Equal("Local feed", Ctl(Of ComboBox)(frm, "CBoxUrl").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FtpFileDialogListsTheConnectedFolderByFilter()
+        File.WriteAllText(Path.Combine(server.Root, "list.xml"), "<a/>")
+        File.WriteAllText(Path.Combine(server.Root, "list.txt"), "text")
+        Dim ftp As New classFTP
+        Assert.True(ftp.Connect("127.0.0.1", "tester", "secret", "", server.Port))
+        Using frm As New frmFileDialog With {.FtpConnection = ftp, .DialogType = "ftp", .Filter = "*.xml", .FilterName = "XML"}
+            frm.Show()
+            Dim names = Ctl(Of ListView)(frm, "ListView1").Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList()
+            Assert.Contains("list.xml", names)
+            Assert.DoesNotContain("list.txt", names)
+            Ctl(Of TextBox)(frm, "TextBox1").Text = "list"
+            Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
+            Assert.Equal("list.xml", frm.FileName)
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LocalOpenListsFilesWithIconsAndRefusesAMissingOne()
+        Dim dir As String = NewFolder()
+        File.WriteAllText(Path.Combine(dir, "here.xml"), "<a/>")
+        File.WriteAllText(Path.Combine(dir, "other.txt"), "")
+        Using frm As New frmFileDialog With {.DialogType = "open", .Path = dir, .Filter = "*.xml", .FilterName = "XML"}
+            frm.Show()
+            Dim list As ListView = Ctl(Of ListView)(frm, "ListView1")
+            Assert.Equal({"here.xml"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Equal(1, list.SmallImageList.Images.Count)
+            Ctl(Of TextBox)(frm, "TextBox1").Text = "missing.xml"
+            ClosingMessageBoxes(Function()
+                                       Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
+                                       Return True
+                                   End Function)
+            Assert.True(frm.Visible)
+            Ctl(Of TextBox)(frm, "TextBox1").Text = "here.xml"
+            Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+            Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WindowListSavesTheCheckedClassesAsIgnoreWindow()
+        AppSettings.Initialize(Path.Combine(NewFolder(), "list.cfg"))
+        AppSettings.SetOption("IgnoreWindow", "WindowsForms10.Window")
+        Using probe As New Form With {.Text = "ListProbe"}
+            probe.Show()
+            Application.DoEvents()
+            Using frm As New frmWindowList
+                frm.Show()
+                Dim items = Ctl(Of ListView)(frm, "ListView1").Items.Cast(Of ListViewItem)().ToList()
+                Dim probeItem = items.First(Function(i) i.SubItems(1).Text = "ListProbe")
+                Assert.True(probeItem.Checked)
+                For Each item In items
+                    item.Checked = False
+                Next
+                probeItem.Checked = True
+                Ctl(Of Button)(frm, "cmdOK").PerformClick()
+            End Using
+        End Using
+        Assert.Equal("WindowsForms10.Window", AppSettings.GetOption("IgnoreWindow"))
+    End Sub
+End Class
+
+Public Class HelperTests
+    <Fact>
+    Public Sub TreeViewRoundTripsThroughAFile()
+        Dim strFile As String = Path.Combine(NewFolder(), "tree.bin")
+        Using tree As New TreeView
+            tree.Nodes.Add("A").Nodes.Add("A1")
+            tree.Nodes.Add("B")
+            MyTreeViewFunc.SaveTreeView(strFile, tree)
+        End Using
+        Using tree As New TreeView
+            MyTreeViewFunc.ReadTreeView(strFile, tree)
+            Assert.Equal({"A", "B"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        End Using
+        Dim missing As String = Path.Combine(NewFolder(), "new.bin")
+        Using tree As New TreeView
+            MyTreeViewFunc.ReadTreeView(missing, tree)
+            Assert.Empty(tree.Nodes)
+        End Using
+        Assert.True(File.Exists(missing))
+    End Sub
+
+    <Fact>
+    Public Sub VernamCodeAndRsaRoundTrip()
+        Dim secret As String = DivFunctions.VernamCode("geheim", "zfnshdvm")
+        Assert.NotEqual("geheim", secret)
+        Assert.Equal("geheim", DivFunctions.VernamCode(secret, "zfnshdvm"))
+        Assert.Equal("a longer secret", DivFunctions.VernamCode(DivFunctions.VernamCode("a longer secret", "key"), "key"))
+        Dim key As String = ""
+        DivFunctions.Rsa_Encrypt("user name", key)
+        Assert.Contains("<RSAKeyValue>", key)
+        Assert.Equal("user name", DivFunctions.Rsa_Decrypt(key))
+        Assert.Null(DivFunctions.Rsa_Decrypt(""))
+    End Sub
+
+    <Fact>
+    Public Sub LinkAndHashDescribeTheirFiles()
+        Dim dir As String = NewFolder()
+        Dim target As String = Path.Combine(dir, "prog.exe")
+        File.WriteAllText(target, "abc")
+        Assert.Equal("900150983CD24FB0D6963F7D28E17F72", DivFunctions.GetMD5Hash(target))
+        Assert.Equal("", DivFunctions.GetMD5Hash(Path.Combine(dir, "none")))
+        Dim lnk As String = Path.Combine(dir, "prog.lnk")
+        Assert.True(Link.CreateLink(target, lnk, "minimize"))
+        Assert.Equal({"Path=" & target, "Arguments=minimize"}, File.ReadAllLines(lnk))
+    End Sub
+End Class
