@@ -28,16 +28,12 @@ Public Class PhraseWriterTests
     Public Sub ReplaceParameterFillsDateTimeAndCode()
         Using frm As New Form1
             Dim codegen As String = Path.Combine(NewFolder(), "codegen.txt")
-            File.WriteAllText(codegen, "4711")
+            File.WriteAllText(codegen, "A1-4711" & vbNewLine & "XY skipped" & vbNewLine)
             frm.GetType().GetField("strCodegen", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, codegen)
             Dim result As String = CStr(Invoke(frm, "ReplaceParameter", "%shortdate%|%longdate%|%shorttime%|%code%|%other%", True))
-            Assert.Equal(FormatDateTime(Date.Today, DateFormat.ShortDate) & "|" & FormatDateTime(Date.Today, DateFormat.LongDate) & "|" & FormatDateTime(Date.Now, DateFormat.ShortTime) & "|" & ReadCode(frm) & "|%other%", result)
+            Assert.Equal(FormatDateTime(Date.Today, DateFormat.ShortDate) & "|" & FormatDateTime(Date.Today, DateFormat.LongDate) & "|" & FormatDateTime(Date.Now, DateFormat.ShortTime) & "|A1-4711" & vbNewLine & "|%other%", result)
         End Using
     End Sub
-
-    Private Shared Function ReadCode(ByVal frm As Form1) As String
-        Return CStr(Invoke(frm, "ReadCodegen"))
-    End Function
 
     <Fact>
     Public Sub InsertTextPastesThePhraseIntoTheFocusedWindow()
