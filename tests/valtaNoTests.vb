@@ -17,8 +17,10 @@ Public Class ScriptingAndIniTests
     <Fact>
     Public Sub ScriptingCompilesAndRunsASnippet()
         Dim errors As New List(Of String)
-        AddHandler ErrorLog.DllError, Sub(m) errors.Add(m)
+        Dim handler As ErrorLog.DllErrorEventHandler = Sub(m) errors.Add(m)
+        AddHandler ErrorLog.DllError, handler
         Dim asm = Scripting.CreateAssemblyFromCode("Imports Microsoft.VisualBasic" & vbLf & "Public Class C" & vbLf & "Public Function F() As String" & vbLf & "Return UCase(""ok"") & New System.Drawing.Point(1, 2).X" & vbLf & "End Function" & vbLf & "End Class")
+        RemoveHandler ErrorLog.DllError, handler
         Assert.Equal("", String.Join(vbLf, errors))
         Assert.Equal("OK1", CallByName(asm.CreateInstance("C"), "F", CallType.Method))
     End Sub
