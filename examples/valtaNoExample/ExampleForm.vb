@@ -63,7 +63,7 @@ Public Class ExampleForm
 
     Private Sub FtpDownload()
         If Not Connect("download") Then Exit Sub
-        Dim pick As New frmFileDialog With {.FtpConnection = ftp, .DialogType = "ftp", .Filter = "*.*", .FilterName = "*.*", .DialogName = "Download"}
+        Dim pick As New frmFileDialog With {.FtpConnection = ftp, .DialogType = "ftp", .Filter = "*.txt|*.bin", .FilterName = "*.txt, *.bin", .DialogName = "Download"}
         If pick.ShowDialog() = DialogResult.OK Then
             Dim local As String = IO.Path.Combine(Application.StartupPath, pick.FileName)
             Dim status As New frmFTPStatus With {.FtpConnection = ftp, .ConnectionType = "download", .FTPFile = pick.FileName, .LocalFile = local}
