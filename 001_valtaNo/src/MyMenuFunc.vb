@@ -113,6 +113,17 @@ Public Class MyMenuItem
         End Set
     End Property
 
+    Protected Overrides Sub OnClick(ByVal e As EventArgs)
+        ' Mono clicks a context menu's item inside the menu's pointer grab, where a dialog opened
+        ' by the click gets no input; as on Windows, the click runs once the menu has closed.
+        Dim menu As ContextMenu = GetContextMenu()
+        If menu Is Nothing OrElse menu.SourceControl Is Nothing Then
+            MyBase.OnClick(e)
+        Else
+            menu.SourceControl.BeginInvoke(New MethodInvoker(Sub() MyBase.OnClick(e)))
+        End If
+    End Sub
+
     Protected Overrides Overloads Sub OnSelect(ByVal e As EventArgs)
         If Not _OnSelect Is Nothing Then
             _OnSelect(Me, e)
