@@ -81,6 +81,8 @@ Public Class UltimateMenuItem
         Me.Name = name
         Me.Image = image
         Me.OwnerDraw = True
+        ' Mono measures an owner-drawn item through OnMeasureItem only while MeasureItem has a handler.
+        AddHandler MeasureItem, Sub(sender As Object, e As MeasureItemEventArgs) Return
     End Sub
 
     ''' <summary>
@@ -113,7 +115,7 @@ Public Class UltimateMenuItem
         End If
         Dim sz As SizeF = e.Graphics.MeasureString(Me.Text & "    " & ShortcutText, SystemInformation.MenuFont)
         e.ItemHeight = Math.Max(20, CInt(sz.Height) + 4)
-        e.ItemWidth = If(IsTopLevel, CInt(sz.Width), CInt(sz.Width) + SIDEBAR + 20)
+        e.ItemWidth = If(IsTopLevel, CInt(sz.Width) + 10, CInt(sz.Width) + SIDEBAR + 20)
     End Sub
 
     Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)

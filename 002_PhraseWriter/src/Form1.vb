@@ -362,10 +362,10 @@ Public Class Form1
 
     Private Sub ReadConfigValues()
         ' A configured tree file that no longer exists falls back to default.xml.
-        strTreeFile = AppSettings.GetOption("strTreeFile", Application.StartupPath + "\default.xml")
+        strTreeFile = AppSettings.GetOption("strTreeFile", System.IO.Path.Combine(Application.StartupPath, "default.xml"))
 
         If Not System.IO.File.Exists(strTreeFile) Then
-            strTreeFile = Application.StartupPath + "\default.xml"
+            strTreeFile = System.IO.Path.Combine(Application.StartupPath, "default.xml")
         End If
 
         strCodegen = AppSettings.GetOption("strCodegen", "Z:\obtatro\codegen.txt")
@@ -559,8 +559,9 @@ Public Class Form1
         Dim strFile As String
         ' Every XML file in the program folder is a category. The current one is checked by a
         ' case-insensitive full path compare. A file opened from another folder is therefore not
-        ' listed and never checked.
-        For Each strFile In System.IO.Directory.GetFiles(Application.StartupPath, "*.Xml")
+        ' listed and never checked. The pattern is lower case, as the file names are, since it is
+        ' case-sensitive under Mono.
+        For Each strFile In System.IO.Directory.GetFiles(Application.StartupPath, "*.xml")
             Categorie = New MyMenuItem(System.IO.Path.GetFileNameWithoutExtension(strFile), strFile, AddressOf ChangeXMLFile_OnClick)
             ItemCat.MenuItems.Add(Categorie)
 
@@ -1828,6 +1829,8 @@ Public Class Form1
             '* Change
             MainMenu.MenuItems.Add(New valtaNo.UltimateMenuItem("", "mnuChange", Nothing, Nothing, Shortcut.None))
             MainMenu.MenuItems(1).Text = "Bearbeiten"
+            ' Mono raises no MenuStart, so the Edit menu updates its items when it opens.
+            AddHandler MainMenu.MenuItems(1).Popup, Sub() InitContextMnu()
 
             MainMenu.MenuItems(1).MenuItems.Add(mnuRename)
             MainMenu.MenuItems(1).MenuItems(0).Text = "Umbenennen"

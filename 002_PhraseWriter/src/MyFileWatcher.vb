@@ -1,9 +1,12 @@
 Imports System.IO
 
 Public Class MyFileWatcher
+    ' \programme\eurosystems on the program's drive, C: as a rule; Mono maps no drive letters.
+    Private ReadOnly strFolder As String = Path.Combine(Path.GetPathRoot(Application.StartupPath), "programme", "eurosystems")
+
     Public Sub New()
         ' If the directory does not exist, do nothing.
-        If Not System.IO.Directory.Exists("C:\programme\eurosystems") Then
+        If Not System.IO.Directory.Exists(strFolder) Then
             Return
         End If
 
@@ -11,7 +14,7 @@ Public Class MyFileWatcher
         Dim watcher As New FileSystemWatcher
         ' With the FileName filter, only exactly "eurocut" being created or renamed raises an
         ' event. Content changes do not.
-        watcher.Path = "C:\programme\eurosystems"
+        watcher.Path = strFolder
         ''' <summary>
         ''' Es soll auf die Namensänderung geachtet werden
         ''' </summary>
