@@ -2,7 +2,8 @@ Imports System.Globalization
 
 ''' <summary>
 ''' An owner-drawn list of UI languages, one item per culture name in UserUICultures, each shown
-''' under its native name. LanguageChanged is raised when the user picks another language.
+''' under its native name. LanguageChanged is raised whenever the selected language changes, also
+''' when PreferredUICulture selects it.
 ''' </summary>
 Public Class LanguageComboBox
     Inherits ComboBox
@@ -43,9 +44,9 @@ Public Class LanguageComboBox
             For Each strName As String In Value
                 items.Add(New LanguageItem(strName))
             Next
-            Me.DataSource = items
             Me.DisplayMember = "LangDisplay"
             Me.ValueMember = "LangValue"
+            Me.DataSource = items
             Me.PreferredUICulture = strPreferred
         End Set
     End Property
@@ -67,9 +68,9 @@ Public Class LanguageComboBox
         End Set
     End Property
 
-    Protected Overrides Sub OnSelectionChangeCommitted(ByVal e As EventArgs)
-        MyBase.OnSelectionChangeCommitted(e)
-        RaiseEvent LanguageChanged(Me.PreferredUICulture)
+    Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
+        MyBase.OnSelectedIndexChanged(e)
+        If Me.SelectedIndex > -1 Then RaiseEvent LanguageChanged(Me.PreferredUICulture)
     End Sub
 
     Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)

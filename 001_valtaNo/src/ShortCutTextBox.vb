@@ -34,14 +34,15 @@ Public Class ShortCutTextBox
     Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
         Dim keynum As Keys
         Dim bla As KeysConverter = New KeysConverter
-        ' While only Shift, Ctrl or Alt is held, just the modifiers are shown.
-        If e.KeyValue = Keys.ShiftKey Or e.KeyValue = Keys.ControlKey Or e.KeyValue = Keys.Menu Then
+        ' While only Shift, Ctrl or Alt is held, just the modifiers are shown. KeyCode, since Mono's
+        ' KeyValue also holds the modifiers.
+        If e.KeyCode = Keys.ShiftKey Or e.KeyCode = Keys.ControlKey Or e.KeyCode = Keys.Menu Then
             keynum = e.Modifiers
         Else
-            keynum = CType(e.Modifiers + e.KeyValue, Keys)
+            keynum = CType(e.Modifiers + e.KeyCode, Keys)
         End If
 
-        kKeyCode = CType(e.KeyValue, Keys)
+        kKeyCode = e.KeyCode
         Modifiers = e.Modifiers
         Dim bla2 As String = bla.ConvertToString(keynum)
         Text = bla2.Replace("None", "")
