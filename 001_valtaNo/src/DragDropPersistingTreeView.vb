@@ -344,17 +344,15 @@ Public Class DragDropPersistingTreeView
 
 #Region " Button Movement"
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
-        MyBase.OnKeyDown(e)
-        If bAllowNodeMove Then
-            If SelectedNode Is Nothing Then
-                Exit Sub
-            End If
+        ' The move comes first and a handled key goes no further: Mono's TreeView moves the
+        ' selection in OnKeyDown itself.
+        If bAllowNodeMove And Not SelectedNode Is Nothing Then
             ' Modifiers must be exactly Shift, so Ctrl+Shift or Alt+Shift with an arrow is
-            ' ignored here.
-            If e.Modifiers = Keys.Shift And (e.KeyValue = Keys.Up Or e.KeyValue = Keys.Down) Then
-                If e.KeyValue = Keys.Up Then
+            ' ignored here. KeyCode, since Mono's KeyValue also holds the modifiers.
+            If e.Modifiers = Keys.Shift And (e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down) Then
+                If e.KeyCode = Keys.Up Then
                     MoveNodeUp()
-                ElseIf e.KeyValue = Keys.Down Then
+                ElseIf e.KeyCode = Keys.Down Then
                     MoveNodeDown()
                 End If
                 ' Within this class only keyboard moves set HasChanges, even when the move
@@ -364,6 +362,7 @@ Public Class DragDropPersistingTreeView
                 e.Handled = True
             End If
         End If
+        If Not e.Handled Then MyBase.OnKeyDown(e)
     End Sub
 #End Region
 
