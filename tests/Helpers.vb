@@ -45,10 +45,18 @@ Module Helpers
 
     ''' <summary>Runs the call and closes each message box it shows, as a user pressing OK.</summary>
     Function ClosingMessageBoxes(Of T)(ByVal action As Func(Of T)) As T
+        Return ClosingMessageBoxes(action, Nothing)
+    End Function
+
+    ''' <summary>As above, and counts the message boxes in shown.</summary>
+    Function ClosingMessageBoxes(Of T)(ByVal action As Func(Of T), ByVal shown As List(Of String)) As T
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If f.GetType().Name.Contains("MessageBox") Then f.Close()
+                                       If f.GetType().Name.Contains("MessageBox") Then
+                                           If shown IsNot Nothing Then shown.Add(f.Text)
+                                           f.Close()
+                                       End If
                                    Next
                                End Sub
         timer.Start()

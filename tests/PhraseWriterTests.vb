@@ -93,4 +93,142 @@ Public Class PhraseWriterTests
             Assert.ThrowsAny(Of Exception)(Function() reader.DateTimeOriginal)
         End Using
     End Sub
+
+    ''' <summary>A new Form1 whose settings live in a file of a new folder.</summary>
+    Private Shared Function NewForm() As Form1
+        Dim frm As New Form1
+        AppSettings.Initialize(Path.Combine(NewFolder(), "PhraseWriter.cfg"))
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub ActionPhrasesRunLineByLine()
+        Dim dir As String = NewFolder()
+        Dim tool As String = Path.Combine(dir, "tool.exe")
+        Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
+        File.Copy(Path.Combine(bin, "cmd"), tool)
+        Process.Start("chmod", "+x " & tool).WaitForExit()
+        ' The cmd stand-in is found on PATH, as README's start puts it there.
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Using frm = NewForm()
+            ' Phrases are stored as RTF, as the editor writes them.
+            Dim phrase As New RichTextBox With {.Text = "%startappandwait=" & tool & " /C echo started>" & dir & "/out.txt%" & vbLf & _
+                "%copytoclipboard%=""copied text""" & vbLf & "%cmd%=""echo from cmd"""}
+            frm.Context_OnClick(New MyMenuItem("Actions", phrase.Rtf), EventArgs.Empty)
+            Assert.Equal("started", File.ReadAllText(Path.Combine(dir, "out.txt")).Trim())
+            Assert.Equal("copied text", Clipboard.GetText())
+            Assert.Equal("from cmd", File.ReadAllText(Path.Combine(Application.StartupPath, "cmd.log")).Trim())
+            frm.Context_OnClick(New MyMenuItem("Upper", "%toupper%"), EventArgs.Empty)
+            Assert.Equal("COPIED TEXT", Clipboard.GetText())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScriptPhrasesRunCodeAndFiles()
+        Dim dir As String = NewFolder()
+        File.WriteAllText(Path.Combine(dir, "script.vb"), "Public Class Script" & vbLf & "Public Sub Main()" & vbLf & _
+            "System.IO.File.WriteAllText(""" & dir & "/file.txt"", ""from file"")" & vbLf & "End Sub" & vbLf & "End Class")
+        Using frm = NewForm()
+            Dim code As New RichTextBox With {.Text = "%CreateAssemblyFromCode%" & vbLf & "System.IO.File.WriteAllText(""" & dir & "/code.txt"", ""from code"")"}
+            frm.Context_OnClick(New MyMenuItem("Code", code.Rtf), EventArgs.Empty)
+            frm.Context_OnClick(New MyMenuItem("File", "%CreateAssemblyFromFile=" & dir & "/script.vb%"), EventArgs.Empty)
+            Assert.Equal("from code", File.ReadAllText(Path.Combine(dir, "code.txt")))
+            Assert.Equal("from file", File.ReadAllText(Path.Combine(dir, "file.txt")))
+            Dim shown As New List(Of String)
+            ClosingMessageBoxes(Function()
+                                    frm.Context_OnClick(New MyMenuItem("Missing", "%CreateAssemblyFromFile=" & dir & "/missing.vb%"), EventArgs.Empty)
+                                    Return 0
+                                End Function, shown)
+            Assert.Single(shown)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddEntryTakesTheClipboardUnderItsFolder()
+        Using frm = NewForm()
+            Dim tree = TreeOf(frm)
+            Dim folder = tree.Nodes.Add("Folder")
+            Clipboard.SetText("from clipboard")
+            Invoke(frm, "AddFromClipboard_OnClick", New MyMenuItem("Add", folder), EventArgs.Empty)
+            Invoke(frm, "AddFromClipboard_OnClick", New MyMenuItem("Add", Nothing), EventArgs.Empty)
+            Assert.Equal(1, folder.Nodes.Count)
+            Assert.Equal(2, tree.Nodes.Count)
+            Dim rb As New RichTextBox With {.Rtf = CStr(folder.Nodes(0).Tag)}
+            Assert.Equal("from clipboard", rb.Text.TrimEnd())
+            Assert.True(tree.HasChanges)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CategoryEntrySwitchesTheTreeFile()
+        Using frm = NewForm()
+            Dim other As String = Path.Combine(NewFolder(), "other.xml")
+            Dim source As New DragDropPersistingTreeView
+            source.Nodes.Add("From other file").Tag = "text"
+            source.SaveToXml(other)
+            Process.Start("xdotool", "mousemove 600 400").WaitForExit()
+            WithUser("mousemove 5 790 click 1", Function() Invoke(frm, "ChangeXMLFile_OnClick", New MyMenuItem("other", other), EventArgs.Empty))
+            Assert.Equal(other, AppSettings.GetOption("strTreeFile"))
+            Assert.Equal("From other file", TreeOf(frm).Nodes(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditMenuSortsCopiesAndSavesTheTree()
+        Using frm = NewForm()
+            Dim tree = TreeOf(frm)
+            Dim folder = tree.Nodes.Add("Folder")
+            folder.Nodes.Add("b").Tag = "2"
+            folder.Nodes.Add("a").Tag = "1"
+            Dim file As String = Path.Combine(NewFolder(), "tree.xml")
+            IO.File.WriteAllText(file, "")
+            frm.GetType().GetField("strTreeFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, file)
+            Dim menu = Sub(name As String) Invoke(frm, "MainMenu_Click", New UltimateMenuItem("", name, Nothing, Nothing, Shortcut.None), EventArgs.Empty)
+            tree.SelectedNode = folder
+            menu("mnuSortNode")
+            tree.SelectedNode = folder.Nodes(0)
+            menu("mnuCopyItem")
+            menu("mnuSave")
+            Dim saved As New DragDropPersistingTreeView
+            saved.LoadFromXml(file)
+            Assert.Equal({"a", "a", "b"}, saved.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.False(tree.HasChanges)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditMenuItemsFollowTheSelection()
+        Using frm = NewForm()
+            Dim tree = TreeOf(frm)
+            Dim folder = tree.Nodes.Add("Folder")
+            Dim leaf = folder.Nodes.Add("Leaf")
+            leaf.Tag = "text"
+            Dim enabled = Function() {"mnuRename", "mnuNewItem", "mnuSortNode"}.Select(Function(name) CType(Field(frm, name), MenuItem).Enabled).ToArray()
+            Invoke(frm, "InitContextMnu")
+            Assert.Equal({False, True, False}, enabled())
+            tree.SelectedNode = folder
+            Invoke(frm, "InitContextMnu")
+            Assert.Equal({True, True, True}, enabled())
+            tree.SelectedNode = leaf
+            Invoke(frm, "InitContextMnu")
+            Assert.Equal({True, False, False}, enabled())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditedTextIsKeptOnLeavingTheBox()
+        Using frm = NewForm()
+            Dim tree = TreeOf(frm)
+            Dim node = tree.Nodes.Add("Phrase")
+            tree.SelectedNode = node
+            Dim box = Ctl(Of RichTextBox)(frm, "TextBox1")
+            Invoke(frm, "TextBox1_GotFocus", box, EventArgs.Empty)
+            box.Text = "edited"
+            box.Modified = True
+            Invoke(frm, "TextBox1_LostFocus", box, EventArgs.Empty)
+            Dim rb As New RichTextBox With {.Rtf = CStr(node.Tag)}
+            Assert.Equal("edited", rb.Text.TrimEnd())
+            Assert.True(tree.HasChanges)
+        End Using
+    End Sub
 End Class
