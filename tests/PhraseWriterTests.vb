@@ -231,4 +231,229 @@ Public Class PhraseWriterTests
             Assert.True(tree.HasChanges)
         End Using
     End Sub
+
+    ''' <summary>Runs the call, then puts the thread's UI culture back.</summary>
+    Private Shared Sub KeepingCulture(ByVal action As Action)
+        Dim culture = Threading.Thread.CurrentThread.CurrentUICulture
+        Try
+            action()
+        Finally
+            Threading.Thread.CurrentThread.CurrentUICulture = culture
+        End Try
+    End Sub
+
+    Private Shared Sub SetCulture(ByVal name As String)
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(name)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsOkStoresTheOptionsAndRegistersTheNewHotkey()
+        KeepingCulture(Sub()
+                           Using frm = NewForm()
+                               Dim handle = frm.Handle
+                               Dim timer As New Timer With {.Interval = 200}
+                               AddHandler timer.Tick, Sub()
+                                                          For Each f In Application.OpenForms.OfType(Of frmSettings)().ToList()
+                                                              timer.Stop()
+                                                              Dim key = Ctl(Of ShortCutTextBox)(f, "txtShortcut")
+                                                              key.KeyCode = Keys.F9
+                                                              key.Modifiers = Keys.Control
+                                                              Ctl(Of CheckBox)(f, "chkTooltip").Checked = False
+                                                              Ctl(Of Button)(f, "cmdOK").PerformClick()
+                                                          Next
+                                                      End Sub
+                               timer.Start()
+                               Invoke(frm, "MenuBaseSettings")
+                               timer.Dispose()
+                               Assert.Equal({"F9", "Control", "False"}, {"kKeyCode", "kModifiers", "chkTooltip"}.Select(Function(name) AppSettings.GetOption(name)))
+                               Assert.Equal(1, frm.HotKeys.Count)
+                           End Using
+                       End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The language files lie next to the program (Application.StartupPath), which the program
+    ''' also makes its current folder; they are copied there for the call.
+    ''' </summary>
+    Private Shared Sub WithLanguageFiles(ByVal action As Action)
+        Dim copies As New List(Of String)
+        For Each source In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "PhraseWriter.*.resources")
+            copies.Add(Path.Combine(Application.StartupPath, Path.GetFileName(source)))
+            File.Copy(source, copies.Last(), True)
+        Next
+        Dim folder As String = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(Application.StartupPath)
+        Try
+            KeepingCulture(action)
+        Finally
+            Directory.SetCurrentDirectory(folder)
+            copies.ForEach(AddressOf File.Delete)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TextsFollowTheUICulture()
+        WithLanguageFiles(Sub()
+                              Using frm = NewForm()
+                                  Dim main = CType(Field(frm, "MainMenu"), MainMenu)
+                                  SetCulture("de")
+                                  Invoke(frm, "ChangeUISettings")
+                                  Assert.Equal("Datei", main.MenuItems(0).Text)
+                                  SetCulture("en")
+                                  Invoke(frm, "ChangeUISettings")
+                                  Assert.Equal({"File", "Edit"}, {main.MenuItems(0).Text, main.MenuItems(1).Text})
+                                  Assert.Equal("Add entry", DivFunctions.SearchResString("txtAddFeed", "Eintrag hinzufügen"))
+                              End Using
+                          End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsListTheLanguagesAndCancelRestoresTheOne()
+        WithLanguageFiles(Sub()
+                              AppSettings.Initialize(Path.Combine(NewFolder(), "PhraseWriter.cfg"))
+                              AppSettings.SetOption("Language", "en")
+                              valtaNo.ChangeLanguage.BaseName = "PhraseWriter"
+                              Using f As New frmSettings
+                                  f.Show()
+                                  Dim combo = Ctl(Of LanguageComboBox)(f, "cmbLanguage")
+                                  Assert.Equal({"de", "en"}, combo.UserUICultures.OrderBy(Function(c) c))
+                                  Assert.Equal("Cancel", Ctl(Of Button)(f, "cmdCancel").Text)
+                                  combo.PreferredUICulture = "de"
+                                  Assert.Equal("de", Threading.Thread.CurrentThread.CurrentUICulture.Name)
+                                  Ctl(Of Button)(f, "cmdCancel").PerformClick()
+                                  Assert.Equal("en", Threading.Thread.CurrentThread.CurrentUICulture.Name)
+                                  Assert.Equal("en", AppSettings.GetOption("Language"))
+                              End Using
+                          End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub IgnoredWindowsAreSkippedForInserting()
+        Dim other As Process = Process.Start("xmessage", "-geometry +700+500 other")
+        Dim windows As New EnumWindows
+        ' The window on top comes first; xmessage is raised there before each search.
+        Dim foreground = Function(frm As Form1)
+                             Process.Start("xdotool", "search --class Xmessage windowraise").WaitForExit()
+                             Return windows.ClassName(CInt(Invoke(frm, "SearchForegroundWindow")))
+                         End Function
+        Try
+            For i As Integer = 1 To 100
+                If windows.GetWindowList().Any(Function(w) windows.ClassName(w) = "Xmessage") Then Exit For
+                Threading.Thread.Sleep(50)
+            Next
+            Using frm = NewForm(), list As New PhraseWriter.frmWindowList
+                Assert.Equal("Xmessage", foreground(frm))
+                list.Show()
+                For Each item As ListViewItem In Ctl(Of ListView)(list, "ListView1").Items
+                    item.Checked = (item.Text = "Xmessage")
+                Next
+                Ctl(Of Button)(list, "cmdOK").PerformClick()
+                Assert.Equal("Xmessage", AppSettings.GetOption("IgnoreWindow"))
+                Assert.NotEqual("Xmessage", foreground(frm))
+                ' Entries are compared untrimmed: " Xmessage" is another name.
+                AppSettings.SetOption("IgnoreWindow", "Other, Xmessage")
+                Assert.Equal("Xmessage", foreground(frm))
+            End Using
+        Finally
+            other.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HostMessagesChangeTheLanguageAndCloseUnlessIntern()
+        Dim home As String = NewFolder()
+        Dim ini As String = Path.Combine(home, "lang", "lang.ini")
+        Directory.CreateDirectory(Path.GetDirectoryName(ini))
+        Using key = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("AlmeBex\SellaLor\Home")
+            key.SetValue("", home)
+        End Using
+        KeepingCulture(Sub()
+                           Try
+                               Using frm = NewForm()
+                                   For Each pair In {({"cze", "cs"}), ({"ger", "de"}), ({"fra", "en"})}
+                                       File.WriteAllText(ini, "[Actual]" & vbCrLf & "Default=" & pair(0) & vbCrLf)
+                                       Invoke(frm, "ChangeLangFromEC")
+                                       Assert.Equal(pair(1), AppSettings.GetOption("Language"))
+                                       Assert.Equal(pair(1), Threading.Thread.CurrentThread.CurrentUICulture.Name)
+                                   Next
+                                   frm.Show()
+                                   AppSettings.SetOption("bIntern", "true")
+                                   Invoke(frm, "UpdateFromEc")
+                                   Assert.False(frm.IsDisposed)
+                                   AppSettings.SetOption("bIntern", "false")
+                                   Invoke(frm, "UpdateFromEc")
+                                   Assert.True(frm.IsDisposed)
+                               End Using
+                           Finally
+                               Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("AlmeBex")
+                           End Try
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HelpOpensTheCultureFileElseTheEnglishOne()
+        Dim opened As String = Path.Combine(NewFolder(), "opened.txt")
+        Dim files = {"PhraseWriter_en.chm", "PhraseWriter_fr.chm"}.Select(Function(name) Path.Combine(Application.StartupPath, name)).ToList()
+        ' Mono opens a file by running it; each help file here notes its own name.
+        For Each file In files
+            IO.File.WriteAllText(file, "#!/bin/sh" & vbLf & "echo " & Path.GetFileName(file) & " >> " & opened & vbLf)
+            Process.Start("chmod", "+x " & file).WaitForExit()
+        Next
+        Dim folder As String = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(Application.StartupPath)
+        Try
+            KeepingCulture(Sub()
+                               Using frm = NewForm()
+                                   SetCulture("fr")
+                                   Invoke(frm, "ShowHelp")
+                                   SetCulture("it")
+                                   Invoke(frm, "ShowHelp")
+                               End Using
+                           End Sub)
+            For i As Integer = 1 To 100
+                If File.Exists(opened) AndAlso File.ReadAllLines(opened).Length = 2 Then Exit For
+                Threading.Thread.Sleep(50)
+            Next
+            Assert.Equal({"PhraseWriter_fr.chm", "PhraseWriter_en.chm"}, File.ReadAllLines(opened).OrderBy(Function(l) l.Contains("en")))
+        Finally
+            Directory.SetCurrentDirectory(folder)
+            files.ForEach(AddressOf File.Delete)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BalloonTimerRunsForPhraseItemsOnly()
+        Using frm = NewForm()
+            Dim timer = CType(Field(frm, "TimerBalloon"), Timer)
+            Invoke(frm, "Context_OnSelect", New MenuItem("plain"), EventArgs.Empty)
+            Assert.False(timer.Enabled)
+            Invoke(frm, "Context_OnSelect", New MyMenuItem("Phrase", "Hello"), EventArgs.Empty)
+            Assert.True(timer.Enabled)
+            Invoke(frm, "TimerBalloon_Tick", timer, EventArgs.Empty)
+            Assert.False(timer.Enabled)
+            Assert.Equal(1, timer.Interval)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FileWatcherReportsAnEurocutFile()
+        Dim folder As String = Path.Combine(Path.GetPathRoot(Application.StartupPath), "programme", "eurosystems")
+        Directory.CreateDirectory(folder)
+        Try
+            Dim watcher As New MyFileWatcher
+            Dim shown As New List(Of String)
+            ClosingMessageBoxes(Function()
+                                    File.WriteAllText(Path.Combine(folder, "eurocut"), "")
+                                    For i As Integer = 1 To 100
+                                        Application.DoEvents()
+                                        Threading.Thread.Sleep(50)
+                                        If shown.Count > 0 Then Exit For
+                                    Next
+                                    Return 0
+                                End Function, shown)
+            Assert.Single(shown)
+        Finally
+            Directory.Delete(Path.GetDirectoryName(folder), True)
+        End Try
+    End Sub
 End Class

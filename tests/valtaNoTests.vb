@@ -76,6 +76,33 @@ Public Class TreeAndLanguageTests
     End Sub
 
     <Fact>
+    Public Sub ShiftArrowMovesTheSelectedNode()
+        Using tree As New DragDropPersistingTreeView
+            tree.Nodes.Add("A") : tree.Nodes.Add("B") : tree.Nodes.Add("C")
+            tree.SelectedNode = tree.Nodes(2)
+            Dim e As New KeyEventArgs(Keys.Up Or Keys.Shift)
+            Invoke(tree, "OnKeyDown", e)
+            Assert.Equal({"A", "C", "B"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.Equal("C", tree.SelectedNode.Text)
+            Assert.True(e.Handled And tree.HasChanges)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShortcutBoxKeepsOnlyWholeShortcuts()
+        Using box As New ShortCutTextBox
+            Invoke(box, "OnKeyDown", New KeyEventArgs(Keys.F9 Or Keys.Control))
+            Assert.Equal({"Ctrl+F9", "F9", "Control"}, {box.Text, box.KeyCode.ToString(), box.Modifiers.ToString()})
+            Invoke(box, "OnKeyUp", New KeyEventArgs(Keys.F9 Or Keys.Control))
+            Assert.Equal("Ctrl+F9", box.Text)
+            Invoke(box, "OnKeyDown", New KeyEventArgs(Keys.ControlKey Or Keys.Control))
+            Assert.Equal("Ctrl+", box.Text)
+            Invoke(box, "OnKeyUp", New KeyEventArgs(Keys.ControlKey Or Keys.Control))
+            Assert.Equal({"", "None"}, {box.Text, box.KeyCode.ToString()})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ChangeLanguageAppliesResourcesToCaptions()
         Dim dir As String = NewFolder()
         Using w As New Resources.ResourceWriter(Path.Combine(dir, "Probe.resources"))
