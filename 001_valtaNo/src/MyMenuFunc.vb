@@ -1,6 +1,19 @@
 Imports System.Windows.Forms
 
 Public Class MyMenuFunc
+    ''' <summary>
+    ''' Mono clicks a context menu's item inside the menu's pointer grab, where a dialog opened by
+    ''' the click gets no input; as on Windows, the click runs once the menu has closed.
+    ''' </summary>
+    Friend Shared Sub ClickAfterMenu(ByVal item As MenuItem, ByVal click As MethodInvoker)
+        Dim menu As ContextMenu = item.GetContextMenu()
+        If menu Is Nothing OrElse menu.SourceControl Is Nothing Then
+            click()
+        Else
+            menu.SourceControl.BeginInvoke(click)
+        End If
+    End Sub
+
 
     Private GlParent As Windows.Forms.MenuItem = Nothing
 
@@ -114,14 +127,7 @@ Public Class MyMenuItem
     End Property
 
     Protected Overrides Sub OnClick(ByVal e As EventArgs)
-        ' Mono clicks a context menu's item inside the menu's pointer grab, where a dialog opened
-        ' by the click gets no input; as on Windows, the click runs once the menu has closed.
-        Dim menu As ContextMenu = GetContextMenu()
-        If menu Is Nothing OrElse menu.SourceControl Is Nothing Then
-            MyBase.OnClick(e)
-        Else
-            menu.SourceControl.BeginInvoke(New MethodInvoker(Sub() MyBase.OnClick(e)))
-        End If
+        MyMenuFunc.ClickAfterMenu(Me, Sub() MyBase.OnClick(e))
     End Sub
 
     Protected Overrides Overloads Sub OnSelect(ByVal e As EventArgs)

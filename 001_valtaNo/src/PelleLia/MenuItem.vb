@@ -139,14 +139,7 @@ Namespace PelleLia
 		End Sub
 
 		Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
-			' Mono clicks a context menu's item inside the menu's pointer grab, where a dialog opened
-			' by the click gets no input; as on Windows, the click runs once the menu has closed.
-			Dim menu As ContextMenu = GetContextMenu()
-			If menu Is Nothing OrElse menu.SourceControl Is Nothing Then
-				MyBase.OnClick(e)
-			Else
-				menu.SourceControl.BeginInvoke(New MethodInvoker(Sub() MyBase.OnClick(e)))
-			End If
+			MyMenuFunc.ClickAfterMenu(Me, Sub() MyBase.OnClick(e))
 		End Sub
 
 		Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)
