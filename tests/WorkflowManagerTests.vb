@@ -2,8 +2,7 @@ Imports WorkflowManager
 
 ''' <summary>
 ''' Form1 is created but not shown, so Load and its dongle check do not run; the page is driven
-''' through its browser stand-in. GetEc6Window, which ends each navigation, stops at Mono's
-''' ReleaseComObject, as the start does.
+''' through its browser stand-in. StartEndsWithoutDongle shows it, as the program starts it.
 ''' </summary>
 Public Class WorkflowManagerTests
     Implements IDisposable
@@ -25,7 +24,7 @@ Public Class WorkflowManagerTests
         Dim dir As String = NewFolder()
         File.WriteAllText(Path.Combine(dir, "WorkflowManager.html"), "<html><head></head>" & body & "<a>x</a></body></html>")
         Dim browser As AxSHDocVw.AxWebBrowser = CType(Field(frm, "WebBrowser"), AxSHDocVw.AxWebBrowser)
-        Assert.Throws(Of ArgumentException)(Sub() browser.Navigate(dir & "\WorkflowManager.html"))
+        browser.Navigate(dir & "\WorkflowManager.html")
     End Sub
 
     Private Function Page(ByVal request As String) As String
@@ -43,6 +42,18 @@ Public Class WorkflowManagerTests
         Process.Start("xdotool", "mousemove 100 100").WaitForExit()
         Return WithUser("mousemove 130 " & (110 + index * 20) & " click 1", Function() Page(request))
     End Function
+
+    <Fact>
+    Public Sub StartEndsWithoutDongle()
+        Directory.CreateDirectory(root)
+        File.WriteAllText(Path.Combine(root, "WorkflowManager.html"), "<html><body setparent=""2""><a>x</a></body></html>")
+        frm.Show()
+        Application.DoEvents()
+        Assert.True(CBool(Field(frm, "bCloseApp")))
+        Assert.NotNull(CType(Field(frm, "WebBrowser"), AxSHDocVw.AxWebBrowser).Document)
+        Assert.Null(Field(frm, "hWin"))
+        Assert.True(frm.IsDisposed)
+    End Sub
 
     <Fact>
     Public Sub BodyAttributesLayOutTheWindow()
@@ -106,11 +117,18 @@ Public Class WorkflowManagerTests
         File.WriteAllText(Path.Combine(profile, "start.html"), "")
         File.WriteAllText(Path.Combine(profile, "Colours", "red.pal"), "")
         File.WriteAllText(Path.Combine(profile, "plain.pal"), "")
+        For Each ico As String In {Path.Combine(profile, "menu.ico"), Path.Combine(profile, "Colours", "menu.ico"), Path.Combine(profile, "plain.ico")}
+            Using fs As New FileStream(ico, FileMode.Create)
+                SystemIcons.Application.Save(fs)
+            End Using
+        Next
         Load("<body>")
         Assert.Equal("if ((typeof GetProfilesReturn) != 'undefined') GetProfilesReturn('Shop\\<start.html>');", PageWithMenuClick("callfnct(GetProfiles;)", 0))
+        Assert.NotNull(CType(CType(Field(frm, "ctxProfiles"), ContextMenu).MenuItems(0), UltimateMenuItem).Image)
         Dim pal As ContextMenu = CType(Field(frm, "ctxPal"), ContextMenu)
         Dim script As String = PageWithMenuClick("callfnct(GetPalette;Shop)", 1)
         Assert.Equal({"Colours", "plain"}, pal.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
+        Assert.Equal({True, True}, pal.MenuItems.Cast(Of UltimateMenuItem).Select(Function(m) m.Image IsNot Nothing))
         Assert.Equal({"red"}, pal.MenuItems(0).MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
         Assert.Equal(Path.Combine(profile, "Colours", "red.pal"), pal.MenuItems(0).MenuItems(0).Tag)
         Assert.Equal("if ((typeof GetPaletteReturn) != 'undefined') GetPaletteReturn('Shop/plain.pal');", script)

@@ -371,7 +371,7 @@ Continue2:
         Dim myString As String = ""
         testObj = CreateObject("EuroCut.EcJob")
         myString = CallByName(testObj, "DoMenuCmd", CallType.Method, "10")
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(testObj)
+        If System.Runtime.InteropServices.Marshal.IsComObject(testObj) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(testObj)
         If myString = "1" Then Return True
         Return False
 
@@ -391,7 +391,7 @@ Continue2:
         System.Threading.Thread.Sleep(100)
         myString = CallByName(objCom, strFnctSplit(1), CallType.Method, strParamSplit)
         hWin.execScript("if ((typeof ComReturn) != 'undefined') ComReturn(" & myString & ");", "JScript")
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objCom)
+        If System.Runtime.InteropServices.Marshal.IsComObject(objCom) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(objCom)
         If CurrentDisplayType = DisplayType.None Then Me.TopMost = True : Me.Focus()
     End Sub
 
@@ -426,7 +426,7 @@ Continue2:
 
             testObj = CreateObject("EuroCut.EcJob")
             ParentHwnd = New IntPtr(CInt(CallByName(testObj, "DoMenuCmd", CallType.Method, "11")))
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(testObj)
+            If System.Runtime.InteropServices.Marshal.IsComObject(testObj) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(testObj)
 
             If Not ParentHwnd.Equals(IntPtr.Zero) Then
                 If CurrentDisplayType = DisplayType.Child Then
@@ -512,7 +512,7 @@ Continue2:
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         If m.Msg = MsgAlmebexClosed Then
             If Not iGetStateFnct Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(iGetStateFnct)
+                If System.Runtime.InteropServices.Marshal.IsComObject(iGetStateFnct) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(iGetStateFnct)
                 iGetStateFnct = Nothing
             End If
             CloseApplication()
@@ -530,8 +530,8 @@ Continue2:
                 Dim g As IEnumerator
                 Dim objIcon As System.Drawing.Image = Nothing
                 Dim uItem As UltimateMenuItem
-                If System.IO.File.Exists(CType(f.Current, System.IO.DirectoryInfo).FullName & "\menu.ico") Then _
-                        objIcon = New System.Drawing.Bitmap(CType(f.Current, System.IO.DirectoryInfo).FullName & "\menu.ico")
+                If System.IO.File.Exists(System.IO.Path.Combine(CType(f.Current, System.IO.DirectoryInfo).FullName, "menu.ico")) Then _
+                        objIcon = New System.Drawing.Bitmap(System.IO.Path.Combine(CType(f.Current, System.IO.DirectoryInfo).FullName, "menu.ico"))
                 uItem = New UltimateMenuItem(CType(f.Current, System.IO.DirectoryInfo).Name, CType(f.Current, System.IO.DirectoryInfo).Name, objIcon, AddressOf ctxProfiles_Click, Shortcut.None)
                 uItem.Tag = CType(f.Current, System.IO.DirectoryInfo).FullName
                 Dim strHtml As String = "<"
@@ -570,8 +570,8 @@ Continue2:
             Dim objIcon As System.Drawing.Image = Nothing
             Dim uItem As UltimateMenuItem
 
-            If System.IO.File.Exists(CType(g.Current, System.IO.DirectoryInfo).FullName & "\menu.ico") Then _
-                    objIcon = New System.Drawing.Bitmap(CType(g.Current, System.IO.DirectoryInfo).FullName & "\menu.ico")
+            If System.IO.File.Exists(System.IO.Path.Combine(CType(g.Current, System.IO.DirectoryInfo).FullName, "menu.ico")) Then _
+                    objIcon = New System.Drawing.Bitmap(System.IO.Path.Combine(CType(g.Current, System.IO.DirectoryInfo).FullName, "menu.ico"))
             uItem = New UltimateMenuItem(CType(g.Current, System.IO.DirectoryInfo).Name, CType(g.Current, System.IO.DirectoryInfo).Name, objIcon, Nothing, Shortcut.None)
             InsertPalSubMenues(uItem.MenuItems, CType(g.Current, System.IO.DirectoryInfo).FullName)
             InsertPalFiles(uItem.MenuItems, CType(g.Current, System.IO.DirectoryInfo).FullName)
@@ -589,8 +589,8 @@ Continue2:
         While g.MoveNext
             objIcon = Nothing
 
-            If System.IO.File.Exists(path & "\" & System.IO.Path.GetFileNameWithoutExtension(CType(g.Current, System.IO.FileInfo).Name) & ".ico") Then
-                objIcon = New System.Drawing.Bitmap(path & "\" & System.IO.Path.GetFileNameWithoutExtension(CType(g.Current, System.IO.FileInfo).Name) & ".ico")
+            If System.IO.File.Exists(System.IO.Path.Combine(path, System.IO.Path.GetFileNameWithoutExtension(CType(g.Current, System.IO.FileInfo).Name) & ".ico")) Then
+                objIcon = New System.Drawing.Bitmap(System.IO.Path.Combine(path, System.IO.Path.GetFileNameWithoutExtension(CType(g.Current, System.IO.FileInfo).Name) & ".ico"))
             End If
 
             uItem = New UltimateMenuItem(CType(g.Current, System.IO.FileInfo).Name, CType(g.Current, System.IO.FileInfo).Name, objIcon, AddressOf ctxPal_Click, Shortcut.None)
