@@ -67,6 +67,17 @@ Module Helpers
         End Try
     End Function
 
+    ''' <summary>Starts xmessage, a window of another program (class Xmessage), and waits until it is listed.</summary>
+    Function StartXmessage(ByVal args As String) As Process
+        Dim other As Process = Process.Start("xmessage", args)
+        Dim windows As New EnumWindows
+        For i As Integer = 1 To 100
+            If windows.GetWindowList().Any(Function(w) windows.ClassName(w) = "Xmessage") Then Exit For
+            Threading.Thread.Sleep(50)
+        Next
+        Return other
+    End Function
+
     ''' <summary>Starts a server process and waits until it takes connections on the port.</summary>
     Function StartServer(ByVal file As String, ByVal args As String, ByVal port As Integer) As Process
         Dim p As Process = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})

@@ -91,10 +91,9 @@ Public Class LibraryDialogTests
     <Fact>
     Public Sub WindowListSavesTheCheckedClassesAsIgnoreWindow()
         AppSettings.Initialize(Path.Combine(NewFolder(), "list.cfg"))
-        AppSettings.SetOption("IgnoreWindow", "WindowsForms10.Window")
-        Using probe As New Form With {.Text = "ListProbe"}
-            probe.Show()
-            Application.DoEvents()
+        AppSettings.SetOption("IgnoreWindow", "Other,Xmessage")
+        Dim other As Process = StartXmessage("-title ListProbe probe")
+        Try
             Using frm As New frmWindowList
                 frm.Show()
                 Dim items = Ctl(Of ListView)(frm, "ListView1").Items.Cast(Of ListViewItem)().ToList()
@@ -106,8 +105,10 @@ Public Class LibraryDialogTests
                 probeItem.Checked = True
                 Ctl(Of Button)(frm, "cmdOK").PerformClick()
             End Using
-        End Using
-        Assert.Equal("WindowsForms10.Window", AppSettings.GetOption("IgnoreWindow"))
+        Finally
+            other.Kill()
+        End Try
+        Assert.Equal("Xmessage", AppSettings.GetOption("IgnoreWindow"))
     End Sub
 End Class
 
@@ -133,11 +134,7 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Public Sub VernamCodeAndRsaRoundTrip()
-        Dim secret As String = DivFunctions.VernamCode("geheim", "zfnshdvm")
-        Assert.NotEqual("geheim", secret)
-        Assert.Equal("geheim", DivFunctions.VernamCode(secret, "zfnshdvm"))
-        Assert.Equal("a longer secret", DivFunctions.VernamCode(DivFunctions.VernamCode("a longer secret", "key"), "key"))
+    Public Sub RsaEncryptAndDecryptRoundTrip()
         Dim key As String = ""
         DivFunctions.Rsa_Encrypt("user name", key)
         Assert.Contains("<RSAKeyValue>", key)

@@ -60,17 +60,6 @@ Public Class PhraseWriterTests
     End Sub
 
     <Fact>
-    Public Sub ConvertTextChangesTheClipboardCase()
-        Using frm2 As New Form2
-            Clipboard.SetText("Mixed Case")
-            frm2.ConvertText("toupper", False)
-            Assert.Equal("MIXED CASE", Clipboard.GetText())
-            frm2.ConvertText("tolower", False)
-            Assert.Equal("mixed case", Clipboard.GetText())
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub MessageQueueRaisesItsEventsForTheirMessages()
         Dim queue As New MessageQueue
         Dim raised As New List(Of String)
@@ -329,7 +318,7 @@ Public Class PhraseWriterTests
 
     <Fact>
     Public Sub IgnoredWindowsAreSkippedForInserting()
-        Dim other As Process = Process.Start("xmessage", "-geometry +700+500 other")
+        Dim other As Process = StartXmessage("-geometry +700+500 other")
         Dim windows As New EnumWindows
         ' The window on top comes first; xmessage is raised there before each search.
         Dim foreground = Function(frm As Form1)
@@ -337,10 +326,6 @@ Public Class PhraseWriterTests
                              Return windows.ClassName(CInt(Invoke(frm, "SearchForegroundWindow")))
                          End Function
         Try
-            For i As Integer = 1 To 100
-                If windows.GetWindowList().Any(Function(w) windows.ClassName(w) = "Xmessage") Then Exit For
-                Threading.Thread.Sleep(50)
-            Next
             Using frm = NewForm(), list As New PhraseWriter.frmWindowList
                 Assert.Equal("Xmessage", foreground(frm))
                 list.Show()

@@ -7,14 +7,15 @@ Public Class Win32Tests
     End Sub
 
     <Fact>
-    Public Sub EnumWindowsListsAShownFormByTitleAndClass()
-        Using frm As New Form With {.Text = "EnumWindowsProbe"}
-            frm.Show()
-            Application.DoEvents()
+    Public Sub EnumWindowsListsAnotherProgramsWindowByTitleAndClass()
+        Dim other As Process = StartXmessage("-title EnumWindowsProbe probe")
+        Try
             Dim ew As New EnumWindows
             Dim found = ew.GetWindowList().Where(Function(h) ew.GetCurrentWindowText(h) = "EnumWindowsProbe").ToList()
             Assert.Single(found)
-            Assert.Equal("WindowsForms10.Window", ew.ClassName(found(0)))
-        End Using
+            Assert.Equal("Xmessage", ew.ClassName(found(0)))
+        Finally
+            other.Kill()
+        End Try
     End Sub
 End Class
