@@ -51,7 +51,7 @@ Public Class FtpTests
     End Sub
 
     <Fact>
-    Public Sub SiteSavedBySettingsIsReadBackByConnectWithItsPassword()
+    Public Sub SitesSavedBySettingsAreReadBackByConnectWhichConnectsToTheFirst()
         Dim favFile As String = Path.Combine(Application.StartupPath, "ftpfav.cfg")
         File.Delete(favFile)
         Using frm As New frmFTPSettings
@@ -61,6 +61,7 @@ Public Class FtpTests
                 box.Text = pair(1)
                 box.DataBindings(0).WriteValue()
             Next
+            Ctl(Of Button)(frm, "cmdAddSite").PerformClick()
             Ctl(Of Button)(frm, "cmdOK").PerformClick()
         End Using
         Assert.DoesNotContain("secret", File.ReadAllText(favFile))

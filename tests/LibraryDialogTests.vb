@@ -75,15 +75,34 @@ Public Class LibraryDialogTests
             Dim list As ListView = Ctl(Of ListView)(frm, "ListView1")
             Assert.Equal({"here.xml"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
             Assert.Equal(1, list.SmallImageList.Images.Count)
-            Ctl(Of TextBox)(frm, "TextBox1").Text = "missing.xml"
+            Dim shown As New List(Of String)
+            For Each name As String In {"missing.xml", "here"}
+                Ctl(Of TextBox)(frm, "TextBox1").Text = name
+                ClosingMessageBoxes(Function()
+                                           Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
+                                           Return True
+                                       End Function, shown)
+                Assert.Equal(1, shown.Count)
+            Next
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+            Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LocalSaveAsksBeforeReplacingAFileTypedWithoutItsExtension()
+        Dim dir As String = NewFolder()
+        File.WriteAllText(Path.Combine(dir, "here.xml"), "<a/>")
+        Using frm As New frmFileDialog With {.DialogType = "save", .Path = dir, .Filter = "*.xml", .FilterName = "XML"}
+            frm.Show()
+            Dim shown As New List(Of String)
+            Ctl(Of TextBox)(frm, "TextBox1").Text = "here"
             ClosingMessageBoxes(Function()
                                        Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
                                        Return True
-                                   End Function)
+                                   End Function, shown)
+            Assert.Single(shown)
             Assert.True(frm.Visible)
-            Ctl(Of TextBox)(frm, "TextBox1").Text = "here.xml"
-            Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
-            Assert.Equal(DialogResult.OK, frm.DialogResult)
             Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
         End Using
     End Sub

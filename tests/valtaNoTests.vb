@@ -126,6 +126,12 @@ Public Class TreeAndLanguageTests
             Assert.Equal("fallback", cl.SearchResString("absent", "fallback"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub UltimateMenuItemDrawsItsShortcutAsTheOtherMenuItems()
+        Dim item As New UltimateMenuItem("Open", "mnuOpen", Nothing, Nothing, Shortcut.CtrlShiftO)
+        Assert.Equal("Ctrl+Shift+O", Field(item, "ShortcutText"))
+    End Sub
 End Class
 
 Public Class HotKeyTests

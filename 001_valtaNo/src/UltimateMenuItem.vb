@@ -103,7 +103,7 @@ Public Class UltimateMenuItem
     Private ReadOnly Property ShortcutText() As String
         Get
             If Me.Shortcut = Shortcut.None OrElse Not Me.ShowShortcut Then Return ""
-            Return CType(Me.Shortcut, Keys).ToString().Replace(", ", "+")
+            Return System.ComponentModel.TypeDescriptor.GetConverter(GetType(Keys)).ConvertToString(CType(Me.Shortcut, Keys))
         End Get
     End Property
 

@@ -104,6 +104,7 @@ Public Class frmFTPConnect
                             txtPassword.DataBindings.Add(New System.Windows.Forms.Binding("text", dsFtpFav, "fav.password"))
                         End If
                     End If
+                    cboxSite.SelectedIndex = 0
                 End If
             End If
 

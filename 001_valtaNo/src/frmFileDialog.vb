@@ -216,9 +216,9 @@ Public Class frmFileDialog
             If Not strFileExtension Is Nothing Then
                 Dim strExt As String
                 For Each strExt In strFileExtension
-                    If File.Exists(strFileName) = True Then
+                    If File.Exists(strFileName & strExt.Substring(1)) = True Then
 
-                        strFileName &= strExt.Substring(1)
+                        Me.strFileName = strFileName & strExt.Substring(1)
                         Return True
                     End If
 
