@@ -136,11 +136,13 @@ End Class
 
 Public Class HotKeyTests
     <Fact>
-    Public Sub HotKeyIsRegisteredOnceOnly()
+    Public Sub HotKeyIsRegisteredOnceOnlyAndClearedFromItsWindow()
         Using frm As New HotKey.HotKeys
             frm.HotKeys.Add(New HotKey.HotKey("first", Keys.F9, HotKey.HotKey.HotKeyModifiers.Control Or HotKey.HotKey.HotKeyModifiers.Alt))
             Assert.Equal(1, frm.HotKeys.Count)
             Assert.Throws(Of HotKey.HotKeyAddException)(Sub() frm.HotKeys.Add(New HotKey.HotKey("again", Keys.F9, HotKey.HotKey.HotKeyModifiers.Control Or HotKey.HotKey.HotKeyModifiers.Alt)))
+            ' Mono may give the form a new window before the keys are cleared.
+            Invoke(frm, "RecreateHandle")
             frm.HotKeys.Clear()
             frm.HotKeys.Add(New HotKey.HotKey("after clear", Keys.F9, HotKey.HotKey.HotKeyModifiers.Control Or HotKey.HotKey.HotKeyModifiers.Alt))
             frm.HotKeys.Clear()

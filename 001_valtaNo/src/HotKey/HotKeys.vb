@@ -36,6 +36,7 @@ Namespace HotKey
         Public Class HotKeyCollection
             Private m_owner As HotKeys
             Private m_list As New List(Of HotKey)
+            Private m_handle As IntPtr
 
             Friend Sub New(ByVal owner As HotKeys)
                 m_owner = owner
@@ -58,12 +59,13 @@ Namespace HotKey
                 If RegisterHotKey(m_owner.Handle, m_list.Count, hk.Modifiers, hk.KeyCode) = 0 Then
                     Throw New HotKeyAddException("The hotkey " & hk.Name & " could not be registered.")
                 End If
+                m_handle = m_owner.Handle
                 m_list.Add(hk)
             End Sub
 
             Public Sub Clear()
                 For id As Integer = 0 To m_list.Count - 1
-                    UnregisterHotKey(m_owner.Handle, id)
+                    UnregisterHotKey(m_handle, id)
                 Next
                 m_list.Clear()
             End Sub
