@@ -653,6 +653,8 @@ Public Class Form1
         '**show window 
         '**
         If Not Me.ShowInTaskbar Then ' prevent code executing before window has compeleted loading
+            ' Mono can drop the hidden form's window after the recreation in Load; Show needs one.
+            If Not Me.IsHandleCreated Then Me.CreateHandle()
             Me.ShowInTaskbar = True
             Me.Show()
             Me.WindowState = FormWindowState.Normal

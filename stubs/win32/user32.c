@@ -139,7 +139,8 @@ int GetWindowLongA(HWND hwnd, int index) {
     if (XGetWindowAttributes(dpy, hwnd, &a) && !x_error) {
         if (a.map_state == IsViewable) value |= WS_VISIBLE;
         char *name = fetch_name(hwnd);
-        if (name) { if (*name && parent_of(hwnd) == DefaultRootWindow(dpy)) value |= WS_BORDER; XFree(name); }
+        /* an override-redirect window (a tooltip, a menu) is a popup without a border */
+        if (name) { if (*name && !a.override_redirect && parent_of(hwnd) == DefaultRootWindow(dpy)) value |= WS_BORDER; XFree(name); }
     }
     END;
     return value;
@@ -198,10 +199,13 @@ unsigned RegisterWindowMessageA(const char *name) {
 
 long FindWindowA(const char *cls, const char *title) {
     Window root, parent, *kids = NULL, found = 0; unsigned n = 0;
+    XWindowAttributes a;
     char buf[256];
     BEGIN;
     if (XQueryTree(dpy, DefaultRootWindow(dpy), &root, &parent, &kids, &n))
         for (int i = n - 1; i >= 0 && !found; i--) {
+            x_error = 0;   /* popups (override-redirect) are no top-level windows */
+            if (!XGetWindowAttributes(dpy, kids[i], &a) || x_error || a.override_redirect) continue;
             char *name = fetch_name(kids[i]);
             int match = name && (!title || strcmp(name, title) == 0);
             if (name) XFree(name);
