@@ -198,6 +198,9 @@ Public Class PhraseWriterTests
             tree.SelectedNode = folder
             Invoke(frm, "InitContextMnu")
             Assert.Equal({True, True, True}, enabled())
+            ' The tree's right-click menu, merged from the Edit menu, shows the same state.
+            Dim treeMenu = CType(Field(frm, "TreeContext"), ContextMenu).MenuItems
+            Assert.Equal({True, True, True, True, True}, Enumerable.Range(0, 5).Select(Function(i) treeMenu(i).Enabled))
             tree.SelectedNode = leaf
             Invoke(frm, "InitContextMnu")
             Assert.Equal({True, False, False}, enabled())

@@ -2369,6 +2369,10 @@ Public Class Form1
                 mnuSortNode.Enabled = False
             End If
         End If
+        ' The tree's menu holds merged copies of the Edit items; under Mono they don't share state.
+        For i As Integer = 0 To TreeContext.MenuItems.Count - 1
+            TreeContext.MenuItems(i).Enabled = MainMenu.MenuItems(1).MenuItems(i).Enabled
+        Next
     End Sub
 #End Region
 
