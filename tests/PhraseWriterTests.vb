@@ -224,6 +224,38 @@ Public Class PhraseWriterTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FontChosenFromTheTextMenuIsKeptOnLeavingTheBox()
+        Using frm = NewForm()
+            Dim tree = TreeOf(frm)
+            Dim node = tree.Nodes.Add("Phrase")
+            node.Tag = New RichTextBox With {.Text = "styled"}.Rtf
+            tree.SelectedNode = node
+            Dim box = Ctl(Of RichTextBox)(frm, "TextBox1")
+            Invoke(frm, "TextBox1_GotFocus", box, EventArgs.Empty)
+            box.SelectAll()
+            ' The user types 20 as the size in the font dialog and presses OK.
+            Dim timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick, Sub()
+                                       For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Text = "Font").ToList()
+                                           timer.Stop()
+                                           Dim all = Function(c As Control) c.Controls.Cast(Of Control)
+                                           Dim controls = all(f).Concat(all(f).SelectMany(all)).ToList()
+                                           Dim sizes = controls.OfType(Of ListBox).First(Function(l) IsNumeric(l.Text))
+                                           sizes.SelectedIndex = sizes.FindStringExact("20")
+                                           controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                                       Next
+                                   End Sub
+            timer.Start()
+            Invoke(frm, "cmChangeFont")
+            timer.Dispose()
+            Invoke(frm, "TextBox1_LostFocus", box, EventArgs.Empty)
+            Dim rb As New RichTextBox With {.Rtf = CStr(node.Tag)}
+            rb.Select(0, 1)
+            Assert.Equal(20.0F, rb.SelectionFont.SizeInPoints)
+        End Using
+    End Sub
+
     ''' <summary>Runs the call, then puts the thread's UI culture back.</summary>
     Private Shared Sub KeepingCulture(ByVal action As Action)
         Dim culture = Threading.Thread.CurrentThread.CurrentUICulture

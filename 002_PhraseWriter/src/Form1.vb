@@ -2621,6 +2621,7 @@ Public Class Form1
         If NewFont.ShowDialog = DialogResult.OK Then
             TextBox1.SelectionFont = NewFont.Font
             TextBox1.SelectionColor = NewFont.Color
+            TextBox1.Modified = True ' Mono sets it for typed text only
         End If
 
         NewFont = Nothing
