@@ -182,6 +182,10 @@ Public Class PhraseWriterTests
             saved.LoadFromXml(file)
             Assert.Equal({"a", "a", "b"}, saved.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             Assert.False(tree.HasChanges)
+            ' File > New, then Edit > New: the new entry is the new tree's root.
+            menu("mnuNew")
+            menu("mnuNewItem")
+            Assert.Equal({"Neuer Eintrag"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         End Using
     End Sub
 

@@ -709,6 +709,7 @@ Public Class Form1
         '**TreeNodes aus Cfg Datei laden und Symbol zúweisen
         '**
         TreeView1.Nodes.Clear()
+        TreeView1.SelectedNode = Nothing ' Mono keeps a removed node selected
         TextBox1.Clear()
         TreeView1.LoadFromXml(strTreeFile)
 
@@ -1978,6 +1979,7 @@ Public Class Form1
 
         strTreeFile = ""
         TreeView1.Nodes.Clear()
+        TreeView1.SelectedNode = Nothing ' Mono keeps a removed node selected
         TextBox1.Rtf = ""
         StatusFilename.Text = ""
         StatusZoom.Text = "Zoom: 100%"
@@ -2213,7 +2215,7 @@ Public Class Form1
         Try
             NewFont.ShowColor = True
             NewFont.AllowScriptChange = False
-            NewFont.Font = CType(strinit.ConvertFromString(AppSettings.GetOption("def_Font", "Microsoft Sans Serif; 8,25pt")), Font)
+            NewFont.Font = CType(strinit.ConvertFromString(AppSettings.GetOption("def_Font", strinit.ConvertToString(New Font("Microsoft Sans Serif", 8.25F)))), Font)
             ' -16777216 is &HFF000000, opaque black.
             NewFont.Color = Color.FromArgb(CInt(AppSettings.GetOption("def_Font_Color", "-16777216")))
 
@@ -2630,7 +2632,7 @@ Public Class Form1
     Private Sub SetTextDefault()
         Dim strinit As New FontConverter
 
-        TextBox1.Font = CType(strinit.ConvertFromString(AppSettings.GetOption("def_Font", "Microsoft Sans Serif; 8,25pt")), Font)
+        TextBox1.Font = CType(strinit.ConvertFromString(AppSettings.GetOption("def_Font", strinit.ConvertToString(New Font("Microsoft Sans Serif", 8.25F)))), Font)
         TextBox1.ForeColor = Color.FromArgb(CInt(AppSettings.GetOption("def_Font_Color", "-16777216")))
         strinit = Nothing
     End Sub
