@@ -324,13 +324,15 @@ Public Class PhraseWriterTests
         WithLanguageFiles(Sub()
                               Using frm = NewForm()
                                   Dim main = CType(Field(frm, "MainMenu"), MainMenu)
-                                  SetCulture("de")
-                                  Invoke(frm, "ChangeUISettings")
-                                  Assert.Equal("Datei", main.MenuItems(0).Text)
+                                  Invoke(frm, "InitContextTextbox")
                                   SetCulture("en")
                                   Invoke(frm, "ChangeUISettings")
                                   Assert.Equal({"File", "Edit"}, {main.MenuItems(0).Text, main.MenuItems(1).Text})
                                   Assert.Equal("Add entry", DivFunctions.SearchResString("txtAddFeed", "Eintrag hinzufügen"))
+                                  ' Back to German: the designer's and the code's texts return.
+                                  SetCulture("de")
+                                  Invoke(frm, "ChangeUISettings")
+                                  Assert.Equal({"Datei", "Ausschneiden"}, {main.MenuItems(0).Text, CType(Field(frm, "cmTxtCut"), MenuItem).Text})
                               End Using
                           End Sub)
     End Sub
@@ -348,6 +350,7 @@ Public Class PhraseWriterTests
                                   Assert.Equal("Cancel", Ctl(Of Button)(f, "cmdCancel").Text)
                                   combo.PreferredUICulture = "de"
                                   Assert.Equal("de", Threading.Thread.CurrentThread.CurrentUICulture.Name)
+                                  Assert.Equal("Abbrechen", Ctl(Of Button)(f, "cmdCancel").Text)
                                   Ctl(Of Button)(f, "cmdCancel").PerformClick()
                                   Assert.Equal("en", Threading.Thread.CurrentThread.CurrentUICulture.Name)
                                   Assert.Equal("en", AppSettings.GetOption("Language"))
