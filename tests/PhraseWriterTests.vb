@@ -328,6 +328,8 @@ Public Class PhraseWriterTests
                                   SetCulture("en")
                                   Invoke(frm, "ChangeUISettings")
                                   Assert.Equal({"File", "Edit"}, {main.MenuItems(0).Text, main.MenuItems(1).Text})
+                                  Invoke(frm, "InitContextMnu")
+                                  Assert.Equal("Rename", CType(Field(frm, "TreeContext"), ContextMenu).MenuItems(0).Text)
                                   Assert.Equal("Add entry", DivFunctions.SearchResString("txtAddFeed", "Eintrag hinzufügen"))
                                   ' Back to German: the designer's and the code's texts return.
                                   SetCulture("de")

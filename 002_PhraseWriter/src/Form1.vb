@@ -2371,9 +2371,11 @@ Public Class Form1
                 mnuSortNode.Enabled = False
             End If
         End If
-        ' The tree's menu holds merged copies of the Edit items; under Mono they don't share state.
+        ' The tree's menu holds merged copies of the Edit items; under Mono they share neither state
+        ' nor (translated) text with them.
         For i As Integer = 0 To TreeContext.MenuItems.Count - 1
             TreeContext.MenuItems(i).Enabled = MainMenu.MenuItems(1).MenuItems(i).Enabled
+            TreeContext.MenuItems(i).Text = MainMenu.MenuItems(1).MenuItems(i).Text
         Next
     End Sub
 #End Region
