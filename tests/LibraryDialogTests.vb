@@ -65,6 +65,17 @@ Public Class LibraryDialogTests
         End Using
     End Sub
 
+    ''' <summary>Types the name and presses OK; gives the message boxes shown, each closed.</summary>
+    Private Shared Function TypeAndPressOk(ByVal frm As frmFileDialog, ByVal name As String) As List(Of String)
+        Dim shown As New List(Of String)
+        Ctl(Of TextBox)(frm, "TextBox1").Text = name
+        ClosingMessageBoxes(Function()
+                                Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
+                                Return True
+                            End Function, shown)
+        Return shown
+    End Function
+
     <Fact>
     Public Sub LocalOpenListsFilesWithIconsAndRefusesAMissingOne()
         Dim dir As String = NewFolder()
@@ -75,15 +86,9 @@ Public Class LibraryDialogTests
             Dim list As ListView = Ctl(Of ListView)(frm, "ListView1")
             Assert.Equal({"here.xml"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
             Assert.Equal(1, list.SmallImageList.Images.Count)
-            Dim shown As New List(Of String)
-            For Each name As String In {"missing.xml", "here"}
-                Ctl(Of TextBox)(frm, "TextBox1").Text = name
-                ClosingMessageBoxes(Function()
-                                           Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
-                                           Return True
-                                       End Function, shown)
-                Assert.Equal(1, shown.Count)
-            Next
+            Assert.Single(TypeAndPressOk(frm, "missing.xml"))
+            Assert.True(frm.Visible)
+            Assert.Empty(TypeAndPressOk(frm, "here"))
             Assert.Equal(DialogResult.OK, frm.DialogResult)
             Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
         End Using
@@ -95,13 +100,7 @@ Public Class LibraryDialogTests
         File.WriteAllText(Path.Combine(dir, "here.xml"), "<a/>")
         Using frm As New frmFileDialog With {.DialogType = "save", .Path = dir, .Filter = "*.xml", .FilterName = "XML"}
             frm.Show()
-            Dim shown As New List(Of String)
-            Ctl(Of TextBox)(frm, "TextBox1").Text = "here"
-            ClosingMessageBoxes(Function()
-                                       Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
-                                       Return True
-                                   End Function, shown)
-            Assert.Single(shown)
+            Assert.Single(TypeAndPressOk(frm, "here"))
             Assert.True(frm.Visible)
             Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
         End Using
