@@ -77,7 +77,7 @@ Public Class LibraryDialogTests
     End Function
 
     <Fact>
-    Public Sub LocalOpenListsFilesWithIconsAndRefusesAMissingOne()
+    Public Sub LocalOpenAndSaveCheckTheTypedNameWithTheFilterExtension()
         Dim dir As String = NewFolder()
         File.WriteAllText(Path.Combine(dir, "here.xml"), "<a/>")
         File.WriteAllText(Path.Combine(dir, "other.txt"), "")
@@ -92,12 +92,7 @@ Public Class LibraryDialogTests
             Assert.Equal(DialogResult.OK, frm.DialogResult)
             Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub LocalSaveAsksBeforeReplacingAFileTypedWithoutItsExtension()
-        Dim dir As String = NewFolder()
-        File.WriteAllText(Path.Combine(dir, "here.xml"), "<a/>")
+        ' Saving under the same name, typed without its extension, asks before replacing the file.
         Using frm As New frmFileDialog With {.DialogType = "save", .Path = dir, .Filter = "*.xml", .FilterName = "XML"}
             frm.Show()
             Assert.Single(TypeAndPressOk(frm, "here"))
