@@ -176,7 +176,8 @@ Public Class PhraseWriterTests
             tree.SelectedNode = folder
             menu("mnuSortNode")
             tree.SelectedNode = folder.Nodes(0)
-            menu("mnuCopyItem")
+            ' Copy from the tree's right-click menu, whose items are merged copies of the Edit items.
+            CType(Field(frm, "TreeContext"), ContextMenu).MenuItems(2).PerformClick()
             menu("mnuSave")
             Dim saved As New DragDropPersistingTreeView
             saved.LoadFromXml(file)

@@ -91,6 +91,7 @@ Public Class UltimateMenuItem
     Public Overrides Function CloneMenu() As MenuItem
         Dim item As New UltimateMenuItem(Me.Text, Me.Name, Me.Image, Nothing, Me.Shortcut)
         item.CloneMenu(Me)
+        item.Name = Me.Name
         Return item
     End Function
 
