@@ -48,7 +48,7 @@ Public Class frmSettings
 
     Private Sub LoadSettings()
         Dim convKey As New KeysConverter
-        Me.txtTreeFile.Text = GetOption("strTreeFile", Application.StartupPath & "\default.xml")
+        Me.txtTreeFile.Text = GetOption("strTreeFile", System.IO.Path.Combine(Application.StartupPath, "default.xml"))
         Me.strTreeFile = Me.txtTreeFile.Text
         Me.txtCodegen.Text = GetOption("strCodegen", "Z:\jdoe\codegen.txt")
         Me.chkTooltip.Checked = CBool(GetOption("chkTooltip", "True"))
