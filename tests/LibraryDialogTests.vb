@@ -51,18 +51,21 @@ Public Class LibraryDialogTests
     Public Sub FtpFileDialogListsTheConnectedFolderByFilter()
         File.WriteAllText(Path.Combine(server.Root, "list.xml"), "<a/>")
         File.WriteAllText(Path.Combine(server.Root, "list.txt"), "text")
+        File.WriteAllText(Path.Combine(server.Root, "list.bin"), "data")
         Dim ftp As New classFTP
         Assert.True(ftp.Connect("127.0.0.1", "tester", "secret", "", server.Port))
-        Using frm As New frmFileDialog With {.FtpConnection = ftp, .DialogType = "ftp", .Filter = "*.xml", .FilterName = "XML"}
-            frm.Show()
-            Dim names = Ctl(Of ListView)(frm, "ListView1").Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList()
-            Assert.Contains("list.xml", names)
-            Assert.DoesNotContain("list.txt", names)
-            Ctl(Of TextBox)(frm, "TextBox1").Text = "list"
-            Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
-            Assert.Equal("list.xml", frm.FileName)
-            Assert.Equal(DialogResult.OK, frm.DialogResult)
-        End Using
+        ' A name without an extension gets the first filter's; one of the second filter keeps its own.
+        For Each pick In {"list", "list.bin"}
+            Using frm As New frmFileDialog With {.FtpConnection = ftp, .DialogType = "ftp", .Filter = "*.xml|*.bin", .FilterName = "XML"}
+                frm.Show()
+                Dim names = Ctl(Of ListView)(frm, "ListView1").Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList()
+                Assert.Equal({"list.bin", "list.xml"}, names.OrderBy(Function(n) n))
+                Ctl(Of TextBox)(frm, "TextBox1").Text = pick
+                Ctl(Of Button)(frm, "cmdFileOK").PerformClick()
+                Assert.Equal(If(pick = "list", "list.xml", pick), frm.FileName)
+                Assert.Equal(DialogResult.OK, frm.DialogResult)
+            End Using
+        Next
     End Sub
 
     ''' <summary>Types the name and presses OK; gives the message boxes shown, each closed.</summary>
@@ -93,11 +96,14 @@ Public Class LibraryDialogTests
             Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
         End Using
         ' Saving under the same name, typed without its extension, asks before replacing the file.
-        Using frm As New frmFileDialog With {.DialogType = "save", .Path = dir, .Filter = "*.xml", .FilterName = "XML"}
+        Using frm As New frmFileDialog With {.DialogType = "save", .Path = dir, .Filter = "*.xml|*.txt", .FilterName = "XML"}
             frm.Show()
             Assert.Single(TypeAndPressOk(frm, "here"))
             Assert.True(frm.Visible)
             Assert.Equal(Path.Combine(dir, "here.xml"), frm.FileName.Replace("\", "/"))
+            ' A name with the second filter's extension keeps it.
+            Assert.Single(TypeAndPressOk(frm, "other.txt"))
+            Assert.Equal(Path.Combine(dir, "other.txt"), frm.FileName.Replace("\", "/"))
         End Using
     End Sub
 

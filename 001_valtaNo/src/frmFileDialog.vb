@@ -141,9 +141,9 @@ Public Class frmFileDialog
 
             strFileName = strFile
             If strFileExtension.Length > 0 Then
-                ' Appends the first filter's extension unless it occurs after position 0, e.g.
-                ' "data" becomes "data.xml" for "*.xml|*.txt".
-                If FileName.LastIndexOf(strFileExtension(0).Substring(1)) <= 0 Then
+                ' Appends the first filter's extension unless the name ends with one of the filter's
+                ' extensions, e.g. "data" becomes "data.xml" for "*.xml|*.txt", "data.txt" stays.
+                If Not Array.Exists(strFileExtension, Function(ext) FileName.EndsWith(ext.Substring(1))) Then
                     FileName &= strFileExtension(0).Substring(1)
                 End If
             End If
@@ -170,7 +170,7 @@ Public Class frmFileDialog
             End If
         ElseIf strDialogType.ToLower = "save" Then
             If strFileExtension.Length > 0 Then
-                If FileName.LastIndexOf(strFileExtension(0).Substring(1)) <= 0 Then
+                If Not Array.Exists(strFileExtension, Function(ext) FileName.EndsWith(ext.Substring(1))) Then
                     FileName &= strFileExtension(0).Substring(1)
                 End If
             End If
