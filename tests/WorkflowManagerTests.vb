@@ -87,6 +87,17 @@ Public Class WorkflowManagerTests
     End Sub
 
     <Fact>
+    Public Sub PageCallsOnlyTheHostsClassesAndTheFormsOwnMethods()
+        Load("<body setparent=""2"">")
+        Assert.Equal("if ((typeof ComReturn) != 'undefined') ComReturn(0);", Page("callcom(EuroCut.EcJob;DoMenuCmd;20)"))
+        Assert.Equal("", Page("callcom(WorkflowManagerTests.Probe;Touch;x)"))
+        Assert.False(Probe.Created)
+        Dim title As String = frm.Text
+        Record.Exception(Function() Page("callfnct(set_Text;changed)"))
+        Assert.Equal(title, frm.Text)
+    End Sub
+
+    <Fact>
     Public Sub GetFilesListsTheFolderByFilter()
         Dim dir As String = Path.Combine(root, "files" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
@@ -133,4 +144,17 @@ Public Class WorkflowManagerTests
         Assert.Equal(Path.Combine(profile, "Colours", "red.pal"), pal.MenuItems(0).MenuItems(0).Tag)
         Assert.Equal("if ((typeof GetPaletteReturn) != 'undefined') GetPaletteReturn('Shop/plain.pal');", script)
     End Sub
+End Class
+
+''' <summary>A COM class that is not the host program's; CreateObject finds it by its ProgId.</summary>
+<Runtime.InteropServices.ProgId("WorkflowManagerTests.Probe")> Public Class Probe
+    Public Shared Created As Boolean
+
+    Public Sub New()
+        Created = True
+    End Sub
+
+    Public Function Touch(ByVal text As String) As String
+        Return "1"
+    End Function
 End Class

@@ -378,6 +378,8 @@ Continue2:
     End Function
 
     Private Sub CallCom(ByVal fnct As String)
+        ' Only the host program's own COM classes (EuroCut.*) can be called from the page.
+        If Not fnct.ToLower.StartsWith("eurocut.") Then Exit Sub
         If CurrentDisplayType = DisplayType.None Then Me.TopMost = False : Me.SendToBack()
 
         Dim strFnctSplit As String() = fnct.Split(";")
@@ -446,7 +448,8 @@ Continue2:
         Dim myFctSplit As String() = mybla.Split(";")
         Dim strParamSplit As String() = myFctSplit(1).Split(",")
         If strParamSplit.Length = 1 And strParamSplit(0) = "" Then strParamSplit = Nothing
-        Me.GetType.GetMethod(myFctSplit(0)).Invoke(Me, strParamSplit)
+        ' Only the public methods that Form1 declares itself are the page's to call.
+        Me.GetType.GetMethod(myFctSplit(0), Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly).Invoke(Me, strParamSplit)
     End Sub
 
     Private Sub Form1_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
@@ -468,7 +471,7 @@ Continue2:
             returnVal = SetWindowPos(ParentHwnd, 0, nRec.X, nRec.Y, nRec.Width, nRec.Height, SWP_NOACTIVATE)
             style = GetWindowLong(ParentHwnd, GWL_STYLE)
             If (style And WS_THICKFRAME) Then
-                SetWindowLong(ParentHwnd, GWL_STYLE, (style - WS_THICKFRAME - WS_BORDER))
+                SetWindowLong(ParentHwnd, GWL_STYLE, (style And Not (WS_THICKFRAME Or WS_BORDER)))
             End If
         End If
     End Sub
@@ -607,7 +610,7 @@ Continue2:
         If myPath.Length > strProfilesPath.Length Then
             myPath = myPath.Remove(0, strProfilesPath.Length + 1)
         End If
-        myPath = myPath.Replace("\", "\\")
+        myPath = myPath.Replace("\", "\\").Replace("'", "\'")
         hWin.execScript("if ((typeof GetProfilesReturn) != 'undefined') GetProfilesReturn('" & myPath & "');", "JScript")
 
     End Sub
@@ -616,7 +619,7 @@ Continue2:
         If myPath.Length > strProfilesPath.Length Then
             myPath = myPath.Remove(0, strProfilesPath.Length + 1)
         End If
-        myPath = myPath.Replace("\", "\\")
+        myPath = myPath.Replace("\", "\\").Replace("'", "\'")
 
         hWin.execScript("if ((typeof GetPaletteReturn) != 'undefined') GetPaletteReturn('" & myPath & "');", "JScript")
     End Sub
@@ -753,7 +756,7 @@ Continue2:
             End If
         End If
 
-        hWin.execScript("if ((typeof GetFilesReturn) != 'undefined') GetFilesReturn('" & myFiles & "');", "JScript")
+        hWin.execScript("if ((typeof GetFilesReturn) != 'undefined') GetFilesReturn('" & myFiles.Replace("'", "\'") & "');", "JScript")
     End Sub
     Private Sub EnumDirectories(ByVal dir As String, ByRef Directories As System.Collections.ArrayList)
         Dim dirs As New System.IO.DirectoryInfo(dir)
