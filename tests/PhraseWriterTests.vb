@@ -28,7 +28,7 @@ Public Class PhraseWriterTests
     Public Sub ReplaceParameterFillsDateTimeAndCode()
         Using frm As New Form1
             Dim codegen As String = Path.Combine(NewFolder(), "codegen.txt")
-            File.WriteAllText(codegen, "A1-4711" & vbNewLine & "XY skipped" & vbNewLine)
+            File.WriteAllText(codegen, "A1-4711" & vbNewLine & "Z" & vbNewLine & "XY skipped" & vbNewLine)
             frm.GetType().GetField("strCodegen", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, codegen)
             Dim result As String = CStr(Invoke(frm, "ReplaceParameter", "%shortdate%|%longdate%|%shorttime%|%code%|%other%", True))
             Assert.Equal(FormatDateTime(Date.Today, DateFormat.ShortDate) & "|" & FormatDateTime(Date.Today, DateFormat.LongDate) & "|" & FormatDateTime(Date.Now, DateFormat.ShortTime) & "|A1-4711" & vbNewLine & "|%other%", result)
@@ -107,6 +107,14 @@ Public Class PhraseWriterTests
             Assert.Equal("started", File.ReadAllText(Path.Combine(dir, "out.txt")).Trim())
             Assert.Equal("copied text", Clipboard.GetText())
             Assert.Equal("from cmd", File.ReadAllText(Path.Combine(Application.StartupPath, "cmd.log")).Trim())
+            ' Where cmd.log can't be written, the command's failure goes to the log.
+            File.Delete(Path.Combine(Application.StartupPath, "cmd.log"))
+            Directory.CreateDirectory(Path.Combine(Application.StartupPath, "cmd.log"))
+            Try
+                frm.Context_OnClick(New MyMenuItem("Cmd", "%cmd%=""echo again"""), EventArgs.Empty)
+            Finally
+                Directory.Delete(Path.Combine(Application.StartupPath, "cmd.log"))
+            End Try
             frm.Context_OnClick(New MyMenuItem("Upper", "%toupper%"), EventArgs.Empty)
             Assert.Equal("COPIED TEXT", Clipboard.GetText())
         End Using
@@ -280,15 +288,26 @@ Public Class PhraseWriterTests
         KeepingCulture(Sub()
                            Using frm = NewForm()
                                Dim handle = frm.Handle
+                               ' The tree has unsaved changes; another tree file is chosen, and its save prompt cancelled.
+                               Dim current As String = Path.Combine(NewFolder(), "current.xml")
+                               Dim other As String = Path.Combine(NewFolder(), "other.xml")
+                               File.WriteAllText(current, "")
+                               File.WriteAllText(other, "")
+                               frm.GetType().GetField("strTreeFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, current)
+                               TreeOf(frm).HasChanges = True
                                Dim timer As New Timer With {.Interval = 200}
                                AddHandler timer.Tick, Sub()
                                                           For Each f In Application.OpenForms.OfType(Of frmSettings)().ToList()
-                                                              timer.Stop()
                                                               Dim key = Ctl(Of ShortCutTextBox)(f, "txtShortcut")
                                                               key.KeyCode = Keys.F9
                                                               key.Modifiers = Keys.Control
                                                               Ctl(Of CheckBox)(f, "chkTooltip").Checked = False
+                                                              Ctl(Of TextBox)(f, "txtTreeFile").Text = other
                                                               Ctl(Of Button)(f, "cmdOK").PerformClick()
+                                                          Next
+                                                          For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                                                              timer.Stop()
+                                                              f.Close()
                                                           Next
                                                       End Sub
                                timer.Start()
@@ -296,13 +315,26 @@ Public Class PhraseWriterTests
                                timer.Dispose()
                                Assert.Equal({"F9", "Control", "False"}, {"kKeyCode", "kModifiers", "chkTooltip"}.Select(Function(name) AppSettings.GetOption(name)))
                                Assert.Equal(1, frm.HotKeys.Count)
+                               Assert.Equal(current, Field(frm, "strTreeFile"))
                            End Using
                        End Sub)
     End Sub
 
+    <Fact>
+    Public Sub DraggingATopLevelNodeOverEmptySpaceMovesNothing()
+        Using frm = NewForm()
+            Dim tree = TreeOf(frm)
+            Dim node = tree.Nodes.Add("Top")
+            Dim pt = tree.PointToScreen(New Point(5, tree.ClientSize.Height - 5))
+            Dim e As New DragEventArgs(New DataObject(node), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
+            frm.TreeView1_DragOver(tree, e)
+            Assert.Equal(DragDropEffects.None, e.Effect)
+        End Using
+    End Sub
+
     ''' <summary>
-    ''' The language files lie next to the program (Application.StartupPath), which the program
-    ''' also makes its current folder; they are copied there for the call.
+    ''' The language files lie next to the program (Application.StartupPath); they are copied there
+    ''' for the call, which runs in another current folder, as after a start from elsewhere.
     ''' </summary>
     Private Shared Sub WithLanguageFiles(ByVal action As Action)
         Dim copies As New List(Of String)
@@ -311,7 +343,7 @@ Public Class PhraseWriterTests
             File.Copy(source, copies.Last(), True)
         Next
         Dim folder As String = Directory.GetCurrentDirectory()
-        Directory.SetCurrentDirectory(Application.StartupPath)
+        Directory.SetCurrentDirectory(NewFolder())
         Try
             KeepingCulture(action)
         Finally

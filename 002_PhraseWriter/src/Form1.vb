@@ -1387,16 +1387,16 @@ Public Class Form1
         ioStream = New StreamReader(strCodegen)
 
         strSource = ioStream.ReadToEnd()
+        ioStream.Close()
 
         Dim strCode() As String = Split(strSource, vbNewLine)
         For i = 0 To UBound(strCode) - 1
-            If strCode(i).Length > 0 AndAlso IsNumeric(strCode(i)(1)) Then
+            If strCode(i).Length > 1 AndAlso IsNumeric(strCode(i)(1)) Then
                 strReturn += strCode(i) + vbNewLine
             End If
         Next
 
         ReadCodegen = strReturn
-        ioStream.Close()
     End Function
 
     Private Sub CmdExecute(ByVal strCommand As String)
@@ -1416,8 +1416,10 @@ Public Class Form1
             psInfo.RedirectStandardOutput = True
             psInfo.Arguments = "/C " + strCommand
             p = Process.Start(psInfo)
+            ' Standard error is read alongside, so a command that fills it does not block.
+            Dim ErrorOutput As System.Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync()
             ioStream.Write(p.StandardOutput.ReadToEnd.ToString)
-            Dim AnyError As String = p.StandardError.ReadToEnd().ToString
+            Dim AnyError As String = ErrorOutput.Result.ToString
             If Not AnyError = "" Then
                 ioStream.Write(AnyError)
                 MsgBox(AnyError, MsgBoxStyle.Critical)
@@ -1426,8 +1428,7 @@ Public Class Form1
         Catch ex As Exception
             swErrorLog.WriteLine(ex.ToString)
         Finally
-            ioStream.Flush()
-            ioStream.Close()
+            If Not ioStream Is Nothing Then ioStream.Flush() : ioStream.Close()
             ioStream = Nothing
             psInfo = Nothing
             p = Nothing
@@ -1510,6 +1511,8 @@ Public Class Form1
                 e.Effect = DragDropEffects.Move
                 Exit Sub
             End If
+            ' A top-level node over empty space stays where it is.
+            If DestinationNode Is Nothing Then e.Effect = DragDropEffects.None : Exit Sub
 
             ' Only folders can receive a drop. Walking up from the target rejects dropping a node
             ' onto itself or onto its own descendant, which would cut the subtree out of the tree.
@@ -1621,8 +1624,8 @@ Public Class Form1
             End If
         End If
 
-        'XML
-        File.Copy(strPath, strExportPath, True)
+        'XML, unless it already lies in the program folder
+        If Not String.Equals(System.IO.Path.GetDirectoryName(strPath), Application.StartupPath, StringComparison.OrdinalIgnoreCase) Then File.Copy(strPath, strExportPath, True)
         strTreeFile = strExportPath
         AppSettings.SetOption("strTreeFile", strTreeFile)
         'Load all entries into TreeView
@@ -1995,7 +1998,7 @@ Public Class Form1
         Dim Open As New OpenFileDialog
         Open.Filter = "*.xml|*.xml"
         If System.IO.File.Exists(strTreeFile) Then
-            Open.InitialDirectory = strTreeFile
+            Open.InitialDirectory = System.IO.Path.GetDirectoryName(strTreeFile)
         Else
             Open.InitialDirectory = Application.StartupPath
         End If
@@ -2192,6 +2195,9 @@ Public Class Form1
                 If TreeView1.HasChanges Then
                     If Not CloseFile() = False Then
                         LoadFile()
+                    Else
+                        ' Cancelled: the loaded tree stays, and so does its file.
+                        strTreeFile = strTreeXml
                     End If
                 Else
                     'Daten laden
@@ -2260,7 +2266,7 @@ Public Class Form1
                 strHelpFile = "PhraseWriter_en.chm"
             End If
             If File.Exists(Application.StartupPath + "\" + strHelpFile) Then
-                Process.Start(strHelpFile)
+                Process.Start(System.IO.Path.Combine(Application.StartupPath, strHelpFile))
             End If
 
         Catch ex As Exception

@@ -22,7 +22,7 @@ Public Class frmSettings
 
     Private strTreeFile As String
     Private strCurrentLang As String
-    Private resources As System.Resources.ResourceManager = System.Resources.ResourceManager.CreateFileBasedResourceManager(valtaNo.ChangeLanguage.BaseName, "", Nothing)
+    Private resources As System.Resources.ResourceManager = System.Resources.ResourceManager.CreateFileBasedResourceManager(valtaNo.ChangeLanguage.BaseName, Application.StartupPath, Nothing)
 
     Private Sub SaveSettings()
         ' A path is stored only if the file exists; otherwise the earlier stored value is kept.
@@ -172,6 +172,7 @@ Public Class frmSettings
                     rkApp.DeleteValue("PhraseWriter")
                 End If
             End If
+            rkApp.Close()
         Catch ex As Exception
             WriteDLLError() = ex.ToString()
         End Try
@@ -183,8 +184,10 @@ Public Class frmSettings
             ' A missing value returns the default -1 and counts as not registered; a missing Run
             ' key makes OpenSubKey return Nothing, and the exception path also returns False.
             If rkApp.GetValue("PhraseWriter", -1) = "-1" Then
+                rkApp.Close()
                 Return False
             End If
+            rkApp.Close()
             Return True
         Catch ex As Exception
             WriteDLLError() = ex.ToString()
