@@ -74,5 +74,16 @@ Public Class FtpTests
             Ctl(Of Button)(frm, "cmdConnect").PerformClick()
         End Using
         Assert.True(ftp.Connected)
+        ' A site to test that is not among the saved ones selects none; connecting then reports it.
+        Using frm As New frmFTPConnect With {.MyFTP = New classFTP, .TestConnection = "Absent"}
+            frm.Show()
+            Dim shown As New List(Of String)
+            ClosingMessageBoxes(Function()
+                                    Ctl(Of Button)(frm, "cmdConnect").PerformClick()
+                                    Return 0
+                                End Function, shown)
+            Assert.Single(shown)
+            Assert.True(Ctl(Of Button)(frm, "cmdConnect").Enabled)
+        End Using
     End Sub
 End Class

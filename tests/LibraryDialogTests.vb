@@ -105,6 +105,12 @@ Public Class LibraryDialogTests
             Assert.Single(TypeAndPressOk(frm, "other.txt"))
             Assert.Equal(Path.Combine(dir, "other.txt"), frm.FileName.Replace("\", "/"))
         End Using
+        ' Without a filter set, the default "*.xml" applies.
+        Using frm As New frmFileDialog With {.DialogType = "save", .Path = dir}
+            frm.Show()
+            Assert.Empty(TypeAndPressOk(frm, "new"))
+            Assert.Equal(Path.Combine(dir, "new.xml"), frm.FileName.Replace("\", "/"))
+        End Using
     End Sub
 
     <Fact>
@@ -143,6 +149,18 @@ Public Class HelperTests
         Using tree As New TreeView
             MyTreeViewFunc.ReadTreeView(strFile, tree)
             Assert.Equal({"A", "B"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            ' A Tag that can't be serialized fails the save and leaves the saved file as it was.
+            tree.Nodes(0).Tag = New Control
+            Dim shown As New List(Of String)
+            ClosingMessageBoxes(Function()
+                                    MyTreeViewFunc.SaveTreeView(strFile, tree)
+                                    Return 0
+                                End Function, shown)
+            Assert.Single(shown)
+        End Using
+        Using tree As New TreeView
+            MyTreeViewFunc.ReadTreeView(strFile, tree)
+            Assert.Equal({"A", "B"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         End Using
         Dim missing As String = Path.Combine(NewFolder(), "new.bin")
         Using tree As New TreeView
@@ -159,6 +177,32 @@ Public Class HelperTests
         Assert.Contains("<RSAKeyValue>", key)
         Assert.Equal("user name", DivFunctions.Rsa_Decrypt(key))
         Assert.Null(DivFunctions.Rsa_Decrypt(""))
+        ' Without the stored value the error is shown and Nothing returned.
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKey("SOFTWARE\\SAmAs")
+        Dim shown As New List(Of String)
+        Assert.Null(ClosingMessageBoxes(Function() DivFunctions.Rsa_Decrypt(key), shown))
+        Assert.Single(shown)
+    End Sub
+
+    <Fact>
+    Public Sub EmbeddedResourcesAreListedForTheGivenAssembly()
+        Dim asm As Reflection.Assembly = GetType(PhraseWriter.Form1).Assembly
+        Assert.Equal(asm.GetManifestResourceNames(), DivFunctions.GetListOfEmbeddedResources(asm))
+    End Sub
+
+    <Fact>
+    Public Sub FileIconsGiveEachTypeItsOwnIconAlsoInAFolderWithAComma()
+        Dim dir As String = Path.Combine(NewFolder(), "a,b")
+        Using list As New ListView
+            For Each name In {"a.txt", "b.exe", "c.txt"}
+                list.Items.Add(name).Tag = Path.Combine(dir, name)
+            Next
+            Call New FileIcons().GetFileIcons(list)
+            Dim index = list.Items.Cast(Of ListViewItem).Select(Function(i) i.ImageIndex).ToArray()
+            ' The executable is looked up by its whole path; the text files share their type's icon.
+            Assert.Equal(2, list.SmallImageList.Images.Count)
+            Assert.Equal({1, 0, 1}, index)
+        End Using
     End Sub
 
     <Fact>

@@ -5,11 +5,13 @@ Public Class AppSettingsTests
         AppSettings.Initialize(strFile & ".missing")
         AppSettings.SetOption("Language", "en")
         AppSettings.SetOption("kKeyCode", Keys.F8)
+        AppSettings.SetOption("AppLocation", New Point(-120, 40))
         AppSettings.Store(strFile)
         AppSettings.Initialize(strFile)
         Assert.Equal("en", AppSettings.GetOption("language"))
         Assert.Equal("F8", AppSettings.GetOption("kKeyCode", "0"))
         Assert.Equal("none", AppSettings.GetOption("absent", "none"))
+        Assert.Equal(New Point(-120, 40), AppSettings.GetOptionPoint("AppLocation", Point.Empty))
     End Sub
 End Class
 
@@ -72,6 +74,38 @@ Public Class TreeAndLanguageTests
             Assert.Equal({"C", "B", "A"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             tree.MoveNodeDown()
             Assert.Equal({"A", "C", "B"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            ' A Tag the serializer can't write fails the save and leaves the saved file as it was.
+            tree.Nodes(0).Tag = New Version(1, 0)
+            Dim shown As New List(Of String)
+            ClosingMessageBoxes(Function()
+                                    tree.SaveToXml(strFile)
+                                    Return 0
+                                End Function, shown)
+            Assert.Single(shown)
+        End Using
+        Using tree As New DragDropPersistingTreeView
+            tree.LoadFromXml(strFile)
+            Assert.Equal({"A", "B", "C"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DraggingANodeOverItsOwnSubtreeIsRefusedEveryTime()
+        Using frm As New Form, tree As New DragDropPersistingTreeView With {.Dock = DockStyle.Fill}
+            frm.Controls.Add(tree)
+            frm.Show()
+            Dim source = tree.Nodes.Add("A")
+            Dim child = source.Nodes.Add("A1")
+            tree.Nodes.Add("B")
+            tree.ExpandAll()
+            Dim over = Function(node As TreeNode)
+                           Dim pt = tree.PointToScreen(New Point(node.Bounds.X + 2, node.Bounds.Y + 2))
+                           Dim e As New DragEventArgs(New DataObject(source), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.None)
+                           Invoke(tree, "OnDragOver", e)
+                           Return e.Effect
+                       End Function
+            ' The second event over the same node comes with it already selected.
+            Assert.Equal({DragDropEffects.None, DragDropEffects.None, DragDropEffects.Move}, {over(child), over(child), over(tree.Nodes(1))})
         End Using
     End Sub
 

@@ -152,8 +152,8 @@ Public Class AppSettings
     End Function
 
     ''' <summary>
-    ''' The value is read as "X,Y" and each part is cut to its digits by RemoveChar. "{X=120,Y=40}"
-    ''' gives (120, 40). Fewer than two parts fails the indexing and returns (0, 0).
+    ''' The value is read as "X,Y" and each part is cut to its digits and minus sign by RemoveChar.
+    ''' "{X=-120,Y=40}" gives (-120, 40). Fewer than two parts fails the indexing and returns (0, 0).
     ''' </summary>
     Public Shared Function GetOptionPoint(ByVal OptionName As String) As System.Drawing.Point
         Dim MPos As New System.Drawing.Point
@@ -299,14 +299,14 @@ Public Class AppSettings
     End Function
 
     ''' <summary>
-    ''' Keeps only characters for which Char.IsNumber is true, so " 120}" becomes "120". When none
-    ''' are found it returns Nothing, which CInt reads as 0.
+    ''' Keeps only characters for which Char.IsNumber is true and the minus sign, so "{X=-120"
+    ''' becomes "-120". When none are found it returns Nothing, which CInt reads as 0.
     ''' </summary>
     Private Shared Function RemoveChar(ByVal myString As String) As String
         Try
             Dim myStr As String
             For Each Chr As Char In myString
-                If Char.IsNumber(Chr) Then myStr &= CStr(Chr)
+                If Char.IsNumber(Chr) Or Chr = "-"c Then myStr &= CStr(Chr)
             Next
             Return myStr
         Catch ex As Exception

@@ -73,9 +73,9 @@ Public Class DivFunctions
     End Function
 
     ' Returns a list of names (array of strings) for all the embedded 
-    ' resources in the current assembly.
+    ' resources in the given assembly.
     Public Shared Function GetListOfEmbeddedResources(ByVal myAss As Assembly) As Array
-        Return Assembly.GetExecutingAssembly.GetManifestResourceNames()
+        Return myAss.GetManifestResourceNames()
     End Function
 
     Public Shared Function GetListOfvaltaNoResources() As Array
@@ -95,6 +95,8 @@ Public Class DivFunctions
             Return strValue
         Catch ex As Exception
             Return strDefault
+        Finally
+            resManager.ReleaseAllResources()
         End Try
         resManager = Nothing
     End Function
@@ -195,11 +197,12 @@ Public Class DivFunctions
         Try
             fs = New FileStream(pathName, FileMode.Open, FileAccess.Read)
             arrbHash = md5.ComputeHash(fs)
-            fs.Close()
             strHash = BitConverter.ToString(arrbHash)
             strHash = strHash.Replace("-", "")
             strResult = strHash
         Catch ex As Exception
+        Finally
+            If Not fs Is Nothing Then fs.Close()
         End Try
         Return strResult
     End Function
@@ -226,7 +229,7 @@ Public Class DivFunctions
             Registry.Close()
 
         Catch ex As Exception
-            MsgBox(ex, MsgBoxStyle.Critical, "Error")
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Error")
             valtaNo.ErrorLog.WriteDLLError = ex.ToString
         End Try
     End Function
@@ -250,7 +253,7 @@ Public Class DivFunctions
             Rsa_Decrypt = System.Text.Encoding.UTF8.GetString(RSA.Decrypt(getData, False)) ' dekodieren
 
         Catch ex As Exception
-            MsgBox(ex, MsgBoxStyle.Critical, "Error")
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Error")
             valtaNo.ErrorLog.WriteDLLError = ex.ToString
         End Try
 

@@ -69,17 +69,19 @@ Public Class DragDropPersistingTreeView
 
     ' Can save to .xml file
     Public Sub SaveToXml(ByVal path As String)
-        Dim fstream As FileStream = Nothing
+        Dim fstream As MemoryStream = Nothing
         Dim objXmlSerializer As XmlSerializer
         Dim xtwr As XmlTextWriter = Nothing
 
         Try
             objXmlSerializer = New XmlSerializer(GetType(TreeViewData))
-            ' FileMode.Create truncates an existing file, so an error during serialization can
-            ' leave it partly written or empty.
-            fstream = New FileStream(path, FileMode.Create)
+            ' The tree is written to memory first, so an error during serialization leaves an
+            ' existing file as it was.
+            fstream = New MemoryStream
             xtwr = New XmlTextWriter(fstream, Nothing)
             objXmlSerializer.Serialize(xtwr, New TreeViewData(Me))
+            xtwr.Flush()
+            File.WriteAllBytes(path, fstream.ToArray())
 
         Catch iex As IOException
             MsgBox(iex.Message.ToString(), MsgBoxStyle.Critical)
@@ -90,6 +92,7 @@ Public Class DragDropPersistingTreeView
             ErrorLog.WriteDLLError = uaex.ToString()
             Exit Sub
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
             ErrorLog.WriteDLLError = ex.ToString()
             Exit Sub
         Finally
@@ -209,7 +212,7 @@ Public Class DragDropPersistingTreeView
             If Not node.Tag Is Nothing Then
                 ' A Tag whose type is not marked serializable is dropped and reloads as
                 ' Nothing. XmlSerializer writes an Object field only for types it knows, so
-                ' other Tag types can still make SaveToXml fail and log.
+                ' other Tag types can still make SaveToXml fail and report it.
                 If node.Tag.GetType.IsSerializable = True Then
                     Tag = node.Tag
                 End If
@@ -291,25 +294,25 @@ Public Class DragDropPersistingTreeView
             Dim loc As Point = Me.PointToClient(New Point(e.X, e.Y))
             Dim hoverNode As TreeNode = Me.GetNodeAt(loc)
 
-            ' is the cursor on a different node? If yes, the highlight it
-            '  and check if DnD move is allowed
+            ' is the cursor on a different node? If yes, the highlight it.
+            ' The move is checked on every event, also over the same node.
             If Not (Me.SelectedNode Is hoverNode) Then
                 ' OnDragDrop reads SelectedNode as the destination, so the node highlighted
                 ' here is the one that receives the drop.
                 Me.SelectedNode = hoverNode
-                Dim sourceNode As TreeNode = CType(e.Data.GetData("System.Windows.Forms.TreeNode"), TreeNode)
-
-                ' Walk up from the hovered node through its parents. Meeting the dragged node
-                ' means the target is that node or one of its descendants, so the drop is
-                ' refused and a node cannot move into its own subtree.
-                While Not (hoverNode Is Nothing)
-                    If hoverNode Is sourceNode Then
-                        e.Effect = DragDropEffects.None
-                        Return
-                    End If
-                    hoverNode = hoverNode.Parent
-                End While
             End If
+            Dim sourceNode As TreeNode = CType(e.Data.GetData("System.Windows.Forms.TreeNode"), TreeNode)
+
+            ' Walk up from the hovered node through its parents. Meeting the dragged node
+            ' means the target is that node or one of its descendants, so the drop is
+            ' refused and a node cannot move into its own subtree.
+            While Not (hoverNode Is Nothing)
+                If hoverNode Is sourceNode Then
+                    e.Effect = DragDropEffects.None
+                    Return
+                End If
+                hoverNode = hoverNode.Parent
+            End While
 
             e.Effect = DragDropEffects.Move
         End If

@@ -47,7 +47,7 @@ Public Class EnumWindows
 
 70:         hwnd2 = hwnd
 80:         hwnd = GetWindow(hwnd, GW_HWNDNEXT)
-90:         If IsWindow(hwnd2) = 0 Then GoTo 5
+90:         If hwnd2 <> 0 And IsWindow(hwnd2) = 0 Then GoTo 5
 100:    Loop Until hwnd = 0
 110:    Return COLL
     End Function

@@ -15,8 +15,8 @@ Public Class ExcelImpExp
 
                 Dim dbTables As DataTable = GetTables(conn)
                 ' With several sheets the user picks one, and with one its schema name is used
-                ' minus the trailing "$". An empty list throws on Rows(0) and falls through to
-                ' the prompt below.
+                ' minus the quotes around a name with spaces and the trailing "$". An empty list
+                ' throws on Rows(0) and falls through to the prompt below.
                 If dbTables.Rows.Count > 1 Then
                     Dim frmSelect As New frmSelTable()
                     frmSelect.tables = dbTables.Rows
@@ -26,7 +26,7 @@ Public Class ExcelImpExp
                         Return False
                     End If
                 Else
-                    strTable = dbTables.Rows(0)("TABLE_NAME").ToString.TrimEnd(CType("$", Char()))
+                    strTable = dbTables.Rows(0)("TABLE_NAME").ToString.Trim("'"c).TrimEnd(CType("$", Char()))
                 End If
 
             Catch ex As Exception

@@ -61,6 +61,8 @@ Public Class FileIcons
      ByVal cbFileInfo As Integer, _
      ByVal uFlags As Integer) As IntPtr
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
 #End Region
 
 #Region "Methods"
@@ -299,9 +301,9 @@ Public Class FileIcons
 
 #Region "Private Functions"
     ''' <summary>
-    ''' Each list box entry reads "ext,path" in lower case. Only neighbouring entries with the
-    ''' same extension are merged. Without sorting, one extension can end up with several
-    ''' entries.
+    ''' Each list box entry reads "ext,path" in lower case, split at its first comma, so a path
+    ''' may hold commas. Only neighbouring entries with the same extension are merged. Without
+    ''' sorting, one extension can end up with several entries.
     ''' </summary>
     Private Sub GetUniqueFileTypes(ByRef lvw As ListView, ByRef lst As ListBox)
 
@@ -320,7 +322,7 @@ Public Class FileIcons
         With lst
             For i = 0 To .Items.Count - 1
 
-                a = Split(LCase(.Items(i)), ",")
+                a = Split(LCase(.Items(i)), ",", 2)
 
                 ' These types get one icon per file, because each file can carry its own icon.
                 If a(0) = ".exe" Or a(0) = ".ico" Or a(0) = ".lnk" Then
@@ -368,6 +370,8 @@ Public Class FileIcons
                     ' For these types the lookup is by full path, held in Tag.
                     imgIndex = FileTypeImageIndex(CStr(lvi.Tag), "file")
                     lvi.ImageIndex = imgIndex
+                    ' The next item of another type looks its index up again.
+                    strLast = strExt
                 Else
 
                     If strExt = strLast Then
@@ -398,6 +402,8 @@ Public Class FileIcons
                 If strExt = ".exe" Or strExt = ".ico" Or strExt = ".lnk" Then
                     imgIndex = FileTypeImageIndex(CStr(lvi.Tag), "file")
                     lvi.ImageIndex = imgIndex
+                    ' The next item of another type looks its index up again.
+                    strLast = strExt
                 Else
                     If strExt = strLast Then
                         lvi.ImageIndex = imgIndex
@@ -429,7 +435,8 @@ Public Class FileIcons
                 End If
             Next
         ElseIf SearchType = "ext" Then
-            For i = LBound(FileTypes, 1) To UBound(FileTypes, 1)
+            ' Slot 0 is skipped: its empty Ext would match a file without an extension.
+            For i = LBound(FileTypes, 1) + 1 To UBound(FileTypes, 1)
                 If LCase(strSearch) = LCase(FileTypes(i).Ext) Then
                     FileTypeImageIndex = FileTypes(i).ImageIndex
                     Exit Function
@@ -441,7 +448,7 @@ Public Class FileIcons
     End Function
 
     ''' <summary>
-    ''' The returned Icon wraps the handle that SHGetFileInfo put in hIcon.
+    ''' The returned Icon is a copy; the handle that SHGetFileInfo put in hIcon is destroyed.
     ''' </summary>
     Private Function GetIcon(ByVal Filename As String, ByVal iSize As IconSize) As System.Drawing.Icon
         Dim ico As System.Drawing.Icon
@@ -459,7 +466,8 @@ Public Class FileIcons
                                  SHGFI_ICON)
         End If
 
-        ico = System.Drawing.Icon.FromHandle(shfi.hIcon)
+        ico = CType(System.Drawing.Icon.FromHandle(shfi.hIcon).Clone(), System.Drawing.Icon)
+        DestroyIcon(shfi.hIcon)
 
         Return (ico)
     End Function

@@ -32,9 +32,12 @@ Public Class ImageComboBox
             If Not myComboBoxItem.Image Is Nothing Then
                 ' The height is the item height minus 2, and it is drawn at +1, which leaves a 1
                 ' pixel margin above and below.
-                bm = New Bitmap(myComboBoxItem.Image.ToBitmap, Me.GetImageWidth(myComboBoxItem.Image, e.Bounds.Height - 2), e.Bounds.Height - 2)
-                e.Graphics.DrawImage(bm, (rRectangle.Left + 1), (rRectangle.Top + 1))
-                e.Graphics.DrawString(myComboBoxItem.Text, e.Font, New SolidBrush(e.ForeColor), (rRectangle.Left + Me.GetImageWidth(myComboBoxItem.Image, e.Bounds.Height - 2)), rRectangle.Top)
+                Using icon As Bitmap = myComboBoxItem.Image.ToBitmap, brush As New SolidBrush(e.ForeColor)
+                    bm = New Bitmap(icon, Me.GetImageWidth(myComboBoxItem.Image, e.Bounds.Height - 2), e.Bounds.Height - 2)
+                    e.Graphics.DrawImage(bm, (rRectangle.Left + 1), (rRectangle.Top + 1))
+                    e.Graphics.DrawString(myComboBoxItem.Text, e.Font, brush, (rRectangle.Left + Me.GetImageWidth(myComboBoxItem.Image, e.Bounds.Height - 2)), rRectangle.Top)
+                    bm.Dispose()
+                End Using
             Else
                 e.Graphics.DrawString(myComboBoxItem.Text, e.Font, New SolidBrush(e.ForeColor), rRectangle.Left, rRectangle.Top)
             End If

@@ -27,12 +27,8 @@ Public Class MyTreeViewFunc
 
     Public Shared Sub SaveTreeView(ByVal Pfad As String, ByVal Tree As TreeView)
         Try
-            If File.Exists(Pfad) Then ' Wenn bereits eine Datei vorhanden ist, dann
-                File.Delete(Pfad) ' löschen
-            End If
-
             Dim g As BinaryFormatter = New BinaryFormatter()
-            Dim s As FileStream = New FileStream(Pfad, FileMode.Create)
+            Dim s As MemoryStream = New MemoryStream() ' erst in den Speicher, so bleibt die alte Datei bei einem Fehler
             Dim Data As ArrayList
 
             Data = New ArrayList()
@@ -41,8 +37,14 @@ Public Class MyTreeViewFunc
                 Data.Add(n) ' in ArrayList (Container) einfügen
             Next
 
-            g.Serialize(s, Data) : s.Close() ' Daten komprimieren und in Datei speichern
+            g.Serialize(s, Data) : s.Close() ' Daten komprimieren
+
+            If File.Exists(Pfad) Then ' Wenn bereits eine Datei vorhanden ist, dann
+                File.Delete(Pfad) ' löschen
+            End If
+            File.WriteAllBytes(Pfad, s.ToArray()) ' und in Datei speichern
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
             ErrorLog.WriteDLLError = ex.ToString
         End Try
     End Sub

@@ -43,11 +43,11 @@ Public Class frmFTPConnect
     Private Sub cmdConnect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdConnect.Click
         Dim strHost, strPort, strPath As String
 
-        strHost = dsFtpFav.Tables("fav").Rows(cboxSite.SelectedIndex).Item("host")
-        strPort = dsFtpFav.Tables("fav").Rows(cboxSite.SelectedIndex).Item("port")
-        strPath = dsFtpFav.Tables("fav").Rows(cboxSite.SelectedIndex).Item("path")
-
         Try
+            strHost = dsFtpFav.Tables("fav").Rows(cboxSite.SelectedIndex).Item("host")
+            strPort = dsFtpFav.Tables("fav").Rows(cboxSite.SelectedIndex).Item("port")
+            strPath = dsFtpFav.Tables("fav").Rows(cboxSite.SelectedIndex).Item("path")
+
             MyFTP.Cancel = False
             DisableDisplay()
             LbStatus.Text = DivFunctions.SearchResString("strConnectToServer", "Verbindung wird aufgebaut ...")
@@ -66,6 +66,7 @@ Public Class frmFTPConnect
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, DivFunctions.SearchResString("msgError", "Fehler:"))
         End Try
 
         EnableDisplay()

@@ -57,6 +57,7 @@ Public Class frmFTPSettings
                 strAssemblyname = Assembly.GetExecutingAssembly.FullName.Split(",")
                 strstream = Assembly.GetExecutingAssembly.GetManifestResourceStream(strAssemblyname(0) & ".dummyftpfav.cfg")
                 dsFtpFav.ReadXml(strstream)
+                strstream.Close()
                 strstream = Nothing
                 dsFtpFav.Tables("Fav").Rows(0).Item("description") = SearchResString("strNewSite", "Neue Seite")
             End If
@@ -73,7 +74,7 @@ Public Class frmFTPSettings
             End If
             dsFtpFav.AcceptChanges()
         Catch ex As Exception
-
+            WriteDLLError = ex.ToString
         End Try
     End Function
 
@@ -133,7 +134,7 @@ Public Class frmFTPSettings
 
         Dim intkey As Integer = Asc(e.KeyChar)
 
-        If Not (intkey >= cIntStZiffer And intkey <= cIntEndZiffer) Then
+        If Not (intkey >= cIntStZiffer And intkey <= cIntEndZiffer) And Not Char.IsControl(e.KeyChar) Then
             e.Handled = True
         End If
     End Sub

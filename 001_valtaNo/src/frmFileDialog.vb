@@ -4,7 +4,7 @@ Imports System.IO
 Public Class frmFileDialog
 
     Private strFileExt As String = "*.xml"
-    Private strFileExtension() As String
+    Private strFileExtension() As String = {"*.xml"}
     Private strFilterName As String = ""
     Private strDialogName As String = "Öffnen"
     Private strFileName As String = ""
@@ -40,7 +40,7 @@ Public Class frmFileDialog
         Set(ByVal Value As String)
             strFileExt = Value
             ' Each entry is expected as a wildcard such as "*.xml"; later code drops its first
-            ' character to get ".xml". Until this is set, strFileExtension is Nothing.
+            ' character to get ".xml". Until this is set, the default filter "*.xml" applies.
             strFileExtension = Value.Split("|"c)
         End Set
     End Property

@@ -160,6 +160,8 @@ Public Class frmgethttp
             End If
 
         Catch ex As Exception
+            If Not Fs Is Nothing Then Fs.Close()
+            If Not webrsp Is Nothing Then webrsp.Close()
 
             MessageBox.Show(DivFunctions.SearchResString("msgError", "Fehler:") & " " + Chr(10) + Chr(13) + ex.Message, DivFunctions.SearchResString("msgError", "Fehler:"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             ErrorLog.WriteDLLError = (ex.ToString)

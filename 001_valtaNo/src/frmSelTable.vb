@@ -41,8 +41,9 @@ Public Class frmSelTable
         Dim tmp As Char() = New Char(0) {"$"c}
 
         For Each Drow In colTable
-            ' All trailing '$' are stripped, e.g. "Sheet1$" becomes "Sheet1".
-            ComboBox1.Items.Add(Drow("TABLE_NAME").ToString().TrimEnd(tmp))
+            ' The quotes around a name with spaces and all trailing '$' are stripped, e.g. "Sheet1$"
+            ' becomes "Sheet1" and "'My Sheet$'" becomes "My Sheet".
+            ComboBox1.Items.Add(Drow("TABLE_NAME").ToString().Trim("'"c).TrimEnd(tmp))
         Next
         ' colTable must be set through tables before Load, and must hold at least one row, or this
         ' throws.

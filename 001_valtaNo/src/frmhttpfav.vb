@@ -45,6 +45,7 @@ Public Class frmhttpfav
         If dsHttpFav.Tables.Count = 0 Then
             Dim str As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("valtaNo.dummyhttpfav.cfg")
             dsHttpFav.ReadXml(str)
+            str.Close()
             str = Nothing
         End If
         ' Marks the loaded rows as unchanged, so only the user's edits trigger the save prompt on

@@ -11,6 +11,7 @@
 #include <string.h>
 #include <stdlib.h>
 #include <unistd.h>
+#include <dlfcn.h>
 
 typedef int BOOL;
 typedef struct { int x, y; } POINT;
@@ -282,6 +283,14 @@ BOOL SetWindowPos(HWND hwnd, int after, int x, int y, int cx, int cy, unsigned f
     XSync(dpy, False);
     END;
     return 1;
+}
+
+/* An HICON here is a libgdiplus GpBitmap (see shell32.c); destroying it disposes the image. */
+BOOL DestroyIcon(void *icon) {
+    void *gdip = dlopen("libgdiplus.so.0", RTLD_LAZY);
+    if (!gdip) gdip = dlopen("libgdiplus.so", RTLD_LAZY);
+    int (*dispose)(void *) = gdip ? (int (*)(void *))dlsym(gdip, "GdipDisposeImage") : NULL;
+    return icon && dispose && dispose(icon) == 0;
 }
 
 BOOL ReleaseCapture(void) {

@@ -266,6 +266,7 @@ Namespace PelleLia
 			' The shortcut is right-aligned 10 pixels from the edge. An empty shortcut measures 0
 			' wide and draws nothing.
 			g.DrawString(shortcut, SystemInformation.MenuFont, brush, bounds.Right - shortcutwidth - 10, bounds.Top + 2, stringformat)
+			brush.Dispose()
 		End Sub
 	End Class
 End Namespace

@@ -57,15 +57,19 @@ Public Class ToolBar
         End If
 
         If hot And button.Enabled Then
-            g.FillRectangle(New SolidBrush(Style.BackColor), rect)
+            Using brush As New SolidBrush(Style.BackColor)
+                g.FillRectangle(brush, rect)
+            End Using
             If pressed And Not inDropDown Then
-                g.FillRectangle(New SolidBrush(Style.BackColorHighlighted), rect.X, rect.Y, ButtonSize.Width, ButtonSize.Height)
+                Using brush As New SolidBrush(Style.BackColorHighlighted)
+                    g.FillRectangle(brush, rect.X, rect.Y, ButtonSize.Width, ButtonSize.Height)
+                End Using
 
             End If
-            g.DrawRectangle(New Pen(Color.Black), rect)
+            g.DrawRectangle(Pens.Black, rect)
             If button.Style = ToolBarButtonStyle.DropDownButton Then
                 If Not inDropDown And pressed Then
-                    g.DrawLine(New Pen(Color.Black), rect.Right - 13, rect.Top, rect.Right - 13, rect.Bottom)
+                    g.DrawLine(Pens.Black, rect.Right - 13, rect.Top, rect.Right - 13, rect.Bottom)
                 End If
             End If
         End If
@@ -104,14 +108,18 @@ Public Class ToolBar
         Dim visibleButtonWidth As Integer = button.Rectangle.X
         Dim dropDownRect As New Rectangle(visibleButtonWidth + button.Rectangle.Width - 9, button.Rectangle.Y + button.Rectangle.Height - 12, 12, 12)
         If button.Enabled Then
-            g.FillPolygon(New SolidBrush(Color.Black), New Point() {New Point(dropDownRect.X, dropDownRect.Y), New Point(dropDownRect.X + 5, dropDownRect.Y), New Point(dropDownRect.X + 2, dropDownRect.Y + 3)})
+            g.FillPolygon(Brushes.Black, New Point() {New Point(dropDownRect.X, dropDownRect.Y), New Point(dropDownRect.X + 5, dropDownRect.Y), New Point(dropDownRect.X + 2, dropDownRect.Y + 3)})
         Else
-            g.FillPolygon(New SolidBrush(Color.FromArgb(166, 166, 166)), New Point() {New Point(dropDownRect.X, dropDownRect.Y), New Point(dropDownRect.X + 5, dropDownRect.Y), New Point(dropDownRect.X + 2, dropDownRect.Y + 3)})
+            Using brush As New SolidBrush(Color.FromArgb(166, 166, 166))
+                g.FillPolygon(brush, New Point() {New Point(dropDownRect.X, dropDownRect.Y), New Point(dropDownRect.X + 5, dropDownRect.Y), New Point(dropDownRect.X + 2, dropDownRect.Y + 3)})
+            End Using
         End If
     End Sub
 
     Private Sub DrawSeparator(ByVal g As Graphics, ByVal button As ToolBarButton)
-        g.DrawLine(New Pen(Color.FromArgb(166, 166, 166)), button.Rectangle.X + 1, button.Rectangle.Y + 2, button.Rectangle.X + 1, button.Rectangle.Bottom - 4)
+        Using pen As New Pen(Color.FromArgb(166, 166, 166))
+            g.DrawLine(pen, button.Rectangle.X + 1, button.Rectangle.Y + 2, button.Rectangle.X + 1, button.Rectangle.Bottom - 4)
+        End Using
     End Sub
 End Class
 End Namespace
