@@ -315,7 +315,7 @@ Public Class PhraseWriterTests
                                timer.Dispose()
                                Assert.Equal({"F9", "Control", "False"}, {"kKeyCode", "kModifiers", "chkTooltip"}.Select(Function(name) AppSettings.GetOption(name)))
                                Assert.Equal(1, frm.HotKeys.Count)
-                               Assert.Equal(current, Field(frm, "strTreeFile"))
+                               Assert.Equal({current, current}, {Field(frm, "strTreeFile"), AppSettings.GetOption("strTreeFile")})
                            End Using
                        End Sub)
     End Sub

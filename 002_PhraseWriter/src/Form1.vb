@@ -2198,6 +2198,7 @@ Public Class Form1
                     Else
                         ' Cancelled: the loaded tree stays, and so does its file.
                         strTreeFile = strTreeXml
+                        AppSettings.SetOption("strTreeFile", strTreeFile)
                     End If
                 Else
                     'Daten laden
