@@ -170,7 +170,7 @@ Public Class AppSettings
                     MposString = Split(CV(0)("OptionValue"), ",")
                     MPos.X = CInt(RemoveChar(MposString(0)))
                     MPos.Y = CInt(RemoveChar(MposString(1)))
-                    Return CType(MPos, Point)
+                    Return MPos
                 Else
                     Return New Point
                 End If
@@ -200,7 +200,7 @@ Public Class AppSettings
                     MposString = Split(CV(0)("OptionValue"), ",")
                     MPos.X = CInt(RemoveChar(MposString(0)))
                     MPos.Y = CInt(RemoveChar(MposString(1)))
-                    Return CType(MPos, Point)
+                    Return MPos
                 Else
                     Return DefaultValue
                 End If
@@ -231,7 +231,7 @@ Public Class AppSettings
                     MposString = Split(CV(0)("OptionValue"), ",")
                     MPos.Width = CInt(RemoveChar(MposString(0)))
                     MPos.Height = CInt(RemoveChar(MposString(1)))
-                    Return CType(MPos, Size)
+                    Return MPos
                 Else
                     Return New Size
                 End If
@@ -257,7 +257,7 @@ Public Class AppSettings
                     MposString = Split(CV(0)("OptionValue"), ",")
                     MPos.Width = CInt(RemoveChar(MposString(0)))
                     MPos.Height = CInt(RemoveChar(MposString(1)))
-                    Return CType(MPos, Size)
+                    Return MPos
                 Else
                     Return DefaultValue
                 End If

@@ -171,8 +171,6 @@ Public Class DivFunctions
         If PathRelativePathTo(sPath, sBaseFolder, FILE_ATTRIBUTE_DIRECTORY, sDirOrPath, IIf(bIsFile, FILE_ATTRIBUTE_NORMAL, FILE_ATTRIBUTE_DIRECTORY)) Then
             If sPath.IndexOf(".\") = 0 Then
                 sPath = sPath.Substring(2)
-            Else
-                sPath = sPath
             End If
             sPath = sPath.Substring(0, sPath.IndexOf(vbNullChar))
         Else

@@ -44,11 +44,11 @@ Public Class DragDropPersistingTreeView
                 data.PopulateTree(Me)
 
             Catch iex As IOException
-                MsgBox(iex.Message.ToString(), MsgBoxStyle.Critical)
+                MsgBox(iex.Message, MsgBoxStyle.Critical)
                 ErrorLog.WriteDLLError = iex.ToString()
                 Exit Sub
             Catch uaex As UnauthorizedAccessException
-                MsgBox(uaex.Message.ToString(), MsgBoxStyle.Critical)
+                MsgBox(uaex.Message, MsgBoxStyle.Critical)
                 ErrorLog.WriteDLLError = uaex.ToString()
                 Exit Sub
             Catch ex As Exception
@@ -84,11 +84,11 @@ Public Class DragDropPersistingTreeView
             File.WriteAllBytes(path, fstream.ToArray())
 
         Catch iex As IOException
-            MsgBox(iex.Message.ToString(), MsgBoxStyle.Critical)
+            MsgBox(iex.Message, MsgBoxStyle.Critical)
             ErrorLog.WriteDLLError = iex.ToString()
             Exit Sub
         Catch uaex As UnauthorizedAccessException
-            MsgBox(uaex.Message.ToString(), MsgBoxStyle.Critical)
+            MsgBox(uaex.Message, MsgBoxStyle.Critical)
             ErrorLog.WriteDLLError = uaex.ToString()
             Exit Sub
         Catch ex As Exception

@@ -69,9 +69,7 @@ Public Class FileIcons
     Public Function GetFileIcon(ByVal Filename As String, _
                             ByVal ISize As IconSize) As System.Drawing.Icon
 
-        Dim ReturnIcon As System.Drawing.Icon = GetIcon(Filename, ISize)
-
-        Return (ReturnIcon)
+        Return GetIcon(Filename, ISize)
     End Function
 
     ''' <summary>
@@ -83,7 +81,7 @@ Public Class FileIcons
                         ByVal ISize As IconSize, _
                         ByVal strFileExtensions() As String)
 
-        Dim iMax As String
+        Dim strPattern As String
 
         Dim strSearch As String
 
@@ -91,7 +89,6 @@ Public Class FileIcons
         Dim lvi As ListViewItem
 
         Dim fName As String
-        Dim q As Integer
         Dim a As Integer
         Dim c As Long
 
@@ -110,9 +107,9 @@ Public Class FileIcons
             iml.ColorDepth = ColorDepth.Depth32Bit
         End If
 
-        For Each iMax In strFileExtensions
+        For Each strPattern In strFileExtensions
 
-            Dim strFiles() As String = Directory.GetFiles(strPath, iMax)
+            Dim strFiles() As String = Directory.GetFiles(strPath, strPattern)
 
             For Each fName In strFiles
                 lvi = lvwFiles.Items.Add(Path.GetFileName(fName))
@@ -130,8 +127,7 @@ Public Class FileIcons
         If a Then
             'Create icons for each type of files
             For c = 1 To a
-                q = c
-                strSearch = FileTypes(q).Filename
+                strSearch = FileTypes(c).Filename
                 iml.Images.Add(GetIcon(strSearch, ISize))
                 ' FileTypes starts at 1 but the image list starts at 0. For example, three
                 ' types fill slots 1 to 3 and get images 0 to 2.
@@ -151,7 +147,6 @@ Public Class FileIcons
         Dim lvi As ListViewItem
 
         Dim fName As String
-        Dim q As Integer
         Dim a As Integer
         Dim c As Long
 
@@ -177,9 +172,9 @@ Public Class FileIcons
             lvi.Tag = fName
         Next
 
-        Dim srsFiles As String() = Directory.GetFiles(strPath, "*.rss")
+        Dim rssFiles As String() = Directory.GetFiles(strPath, "*.rss")
 
-        For Each fName In srsFiles
+        For Each fName In rssFiles
             lvi = lvwFiles.Items.Add(Path.GetFileName(fName))
             lvi.Tag = fName
         Next
@@ -191,8 +186,7 @@ Public Class FileIcons
         If a Then
             'Create icons for each type of files
             For c = 1 To a
-                q = c
-                strSearch = FileTypes(q).Filename
+                strSearch = FileTypes(c).Filename
                 iml.Images.Add(GetIcon(strSearch, ISize))
                 FileTypes(c).ImageIndex = c - 1
             Next
@@ -217,7 +211,6 @@ Public Class FileIcons
         lbx.Sorted = True
 
         Dim fName As String
-        Dim q As Integer
         Dim a As Integer
         Dim c As Long
 
@@ -243,8 +236,7 @@ Public Class FileIcons
         If Not a = 0 Then
             'Create icons for each type of files
             For c = 1 To a
-                q = c
-                strSearch = FileTypes(q).Filename
+                strSearch = FileTypes(c).Filename
                 imlS.Images.Add(GetIcon(strSearch, IconSize.Small))
                 ' Both lists get an image at each step, so one ImageIndex fits both views.
                 imlL.Images.Add(GetIcon(strSearch, IconSize.Large))
@@ -267,7 +259,6 @@ Public Class FileIcons
         Dim imlL As New ImageList
         Dim lbx As New ListBox
 
-        Dim q As Integer
         Dim a As Integer
         Dim c As Long
 
@@ -287,8 +278,7 @@ Public Class FileIcons
         If Not a = 0 Then
             'Create icons for each type of files
             For c = 1 To a
-                q = c
-                strSearch = FileTypes(q).Filename
+                strSearch = FileTypes(c).Filename
                 imlS.Images.Add(GetIcon(strSearch, IconSize.Small))
                 imlL.Images.Add(GetIcon(strSearch, IconSize.Large))
                 FileTypes(c).ImageIndex = c - 1

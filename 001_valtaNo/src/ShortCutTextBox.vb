@@ -33,7 +33,7 @@ Public Class ShortCutTextBox
     End Sub
     Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
         Dim keynum As Keys
-        Dim bla As KeysConverter = New KeysConverter
+        Dim keycon As KeysConverter = New KeysConverter
         ' While only Shift, Ctrl or Alt is held, just the modifiers are shown. KeyCode, since Mono's
         ' KeyValue also holds the modifiers.
         If e.KeyCode = Keys.ShiftKey Or e.KeyCode = Keys.ControlKey Or e.KeyCode = Keys.Menu Then
@@ -44,9 +44,8 @@ Public Class ShortCutTextBox
 
         kKeyCode = e.KeyCode
         Modifiers = e.Modifiers
-        Dim bla2 As String = bla.ConvertToString(keynum)
-        Text = bla2.Replace("None", "")
-        bla = Nothing
+        Text = keycon.ConvertToString(keynum).Replace("None", "")
+        keycon = Nothing
 
     End Sub
 

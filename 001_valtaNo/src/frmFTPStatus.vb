@@ -67,16 +67,16 @@ Public Class frmFTPStatus
     ''' dialog then closes with OK. For example, Filesize 2048 and 1024 received shows "(2kb)" and
     ''' "(1kb) .. 50%".
     ''' </summary>
-    Private Sub MyFTP_DownloadProgress(ByVal Filename As String, ByVal BytesReveived As Integer, ByVal Filesize As Integer) Handles MyFTP.DownloadProgress
-        If BytesReveived >= Filesize Then
+    Private Sub MyFTP_DownloadProgress(ByVal Filename As String, ByVal BytesReceived As Integer, ByVal Filesize As Integer) Handles MyFTP.DownloadProgress
+        If BytesReceived >= Filesize Then
             ProgressBar1.Value = 0
             lbInfo.Text = ""
             Me.DialogResult = DialogResult.OK
             Me.Close()
         Else
-            lbInfo.Text = Filename & " (" & Math.Round(Filesize / 1024) & "kb)" + vbCr + vbLf + "(" & Math.Round(BytesReveived / 1024) & "kb) .. " & Math.Round(BytesReveived / Filesize * 100) & "%"
+            lbInfo.Text = Filename & " (" & Math.Round(Filesize / 1024) & "kb)" + vbCr + vbLf + "(" & Math.Round(BytesReceived / 1024) & "kb) .. " & Math.Round(BytesReceived / Filesize * 100) & "%"
             ProgressBar1.Maximum = Filesize
-            ProgressBar1.Value = BytesReveived
+            ProgressBar1.Value = BytesReceived
             ' DoEvents lets a click on the cancel button run during the transfer, which sets
             ' MyFTP.Cancel.
             Application.DoEvents()

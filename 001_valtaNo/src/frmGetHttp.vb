@@ -37,7 +37,6 @@ Public Class frmgethttp
         Dim sDlg As New SaveFileDialog
         Dim FirstName As String
         Dim Folder As String
-        Dim arrhttp() As String
         Dim Url As String
         Dim bReturn As Boolean
 
@@ -48,7 +47,7 @@ Public Class frmgethttp
             ' here gives an empty address and a silent return.
             If CBoxUrl.Text.Length > 4 Then
                 If CBoxUrl.Text.ToLower.Substring(0, 4) = "http" Then
-                    Url = CBoxUrl.Text.ToString
+                    Url = CBoxUrl.Text
                 Else
                     Url = ""
                 End If
@@ -72,7 +71,6 @@ Public Class frmgethttp
         Select Case sDlg.ShowDialog
             Case DialogResult.OK
                 sSaveFileName = sDlg.FileName
-                arrhttp = sSaveFileName.Split("\")
                 FirstName = Path.GetFileName(sSaveFileName)
                 Folder = Path.GetDirectoryName(sSaveFileName)
                 System.Windows.Forms.Application.DoEvents()

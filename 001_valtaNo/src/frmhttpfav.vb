@@ -87,7 +87,7 @@ MsgErr:
         dsHttpFav = Nothing : strFavPath = Nothing
     End Sub
     Private Sub ChangeUISettings()
-        Dim cl As ChangeLanguage = New ChangeLanguage(Me.resources, CType(Me, Form))
+        Dim cl As ChangeLanguage = New ChangeLanguage(Me.resources, Me)
         cl.NewLanguage()
     End Sub
 End Class

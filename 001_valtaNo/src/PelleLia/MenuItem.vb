@@ -105,8 +105,7 @@ Namespace PelleLia
 			' Comparing with Nothing tests against Shortcut.None, so the text is only rebuilt when
 			' a shortcut is assigned.
 			If Shortcut <> Nothing Then
-				Dim sc As Keys = New Keys
-				sc = Shortcut
+				Dim sc As Keys = Shortcut
 				' A set Shortcut overwrites any ShortcutText assigned by hand, using the Keys
 				' converter's text (for example "Ctrl+S"), since every Shortcut value is also a
 				' Keys value.

@@ -45,9 +45,8 @@ Public Class ToolBar
         ' DrawRectangle covers width plus one pixels.
         rect = New Rectangle(rect.X, rect.Y, rect.Width - 1, rect.Height - 1)
         Dim hotPos As Point = PointToClient(MousePosition)
-        Dim pressed As Boolean = False, inDropDown As Boolean = False
-        Dim pressed2 As Boolean = Control.MouseButtons = System.Windows.Forms.MouseButtons.Left And button.Rectangle.Contains(hotPos)
-        pressed = pressed2
+        Dim inDropDown As Boolean = False
+        Dim pressed As Boolean = Control.MouseButtons = System.Windows.Forms.MouseButtons.Left And button.Rectangle.Contains(hotPos)
         If button.Style = ToolBarButtonStyle.DropDownButton Then
             Dim dropRectangle As Rectangle
             ' The last 12 pixels form the arrow zone, and pressing there draws no pressed fill or
@@ -105,8 +104,7 @@ Public Class ToolBar
     End Sub
 
     Private Sub DrawArrow(ByVal g As Graphics, ByVal button As ToolBarButton)
-        Dim visibleButtonWidth As Integer = button.Rectangle.X
-        Dim dropDownRect As New Rectangle(visibleButtonWidth + button.Rectangle.Width - 9, button.Rectangle.Y + button.Rectangle.Height - 12, 12, 12)
+        Dim dropDownRect As New Rectangle(button.Rectangle.X + button.Rectangle.Width - 9, button.Rectangle.Y + button.Rectangle.Height - 12, 12, 12)
         If button.Enabled Then
             g.FillPolygon(Brushes.Black, New Point() {New Point(dropDownRect.X, dropDownRect.Y), New Point(dropDownRect.X + 5, dropDownRect.Y), New Point(dropDownRect.X + 2, dropDownRect.Y + 3)})
         Else
