@@ -608,7 +608,7 @@ Public Class Form1
     Private Function SearchForegroundWindow() As Integer
         Dim zuletztAktiv As Integer
         Dim EnumWin As New EnumWindows
-        Dim iWindow As String
+        Dim strClassName As String
         Dim bIgnoreWindow As Boolean = False
 
         Dim aZuletztAktiv() As Integer = EnumWin.GetWindowList()
@@ -617,18 +617,18 @@ Public Class Form1
         If aZuletztAktiv.Length > 0 Then
             Dim fenster As Integer
             For Each fenster In aZuletztAktiv
-                iWindow = EnumWin.ClassName(fenster)
+                strClassName = EnumWin.ClassName(fenster)
                 bIgnoreWindow = False
                 Dim str As String
                 For Each str In aIgnorierteFenster
-                    If str = iWindow Then
+                    If str = strClassName Then
                         bIgnoreWindow = True
                     End If
                 Next
                 If Not bIgnoreWindow Then
                     Return fenster
                 End If
-                iWindow = ""
+                strClassName = ""
             Next
         End If
         Return zuletztAktiv
@@ -808,7 +808,7 @@ Public Class Form1
                             If str.IndexOf("%copytoclipboard%=") > -1 Then
                                 ' Receives the whole snippet, so every matching line copies the
                                 ' value of the first %copytoclipboard%="..." in it.
-                                CopyToCipBoard(rb.Text)
+                                CopyToClipBoard(rb.Text)
                             Else
                                 If str.IndexOf("%cmd%=") > -1 Then
                                     CmdExecute(str)
@@ -1110,7 +1110,7 @@ Public Class Form1
                     ' on every hover.
                     If NotifyIcon.Visible And CBool(AppSettings.GetOption("chkTooltip", "True")) And Not bMenuFromNotifyIcon Then
                         Try
-                            valtaNo.BalloonToolTip.NotifyBalloon(NotifyIcon, [MnuItem].Text, ReplaceParameter(rb.Text), valtaNo.BalloonToolTip.BalloonMessageType.Info, 1)
+                            valtaNo.BalloonToolTip.NotifyBalloon(NotifyIcon, MnuItem.Text, ReplaceParameter(rb.Text), valtaNo.BalloonToolTip.BalloonMessageType.Info, 1)
                         Catch ex As Exception
                             valtaNo.BalloonToolTip.NotifyBalloon(NotifyIcon, "", "", valtaNo.BalloonToolTip.BalloonMessageType.Info, 1)
                         End Try
@@ -1218,7 +1218,7 @@ Public Class Form1
     ''' %copytoclipboard%="abc" gives abc. The value ends at the next double quote, so it cannot
     ''' contain one.
     ''' </summary>
-    Private Sub CopyToCipBoard(ByVal strText As String)
+    Private Sub CopyToClipBoard(ByVal strText As String)
         Dim dataObj As New System.Windows.Forms.DataObject
 
         Try
@@ -1271,8 +1271,6 @@ Public Class Form1
     ''' neither the clipboard nor the database.
     ''' </summary>
     Private Function ReplaceParameter(ByVal strText As String, Optional ByVal Init As Boolean = False) As String
-        Dim strReturn As String
-
         Dim sText As New StringBuilder(strText)
 
         ' Dates and times follow the current culture.
@@ -1290,8 +1288,7 @@ Public Class Form1
             sText = sText.Replace("%anrede_eng%", GetAnrede("eng"))
         End If
 
-        strReturn = sText.ToString()
-        Return strReturn
+        Return sText.ToString()
     End Function
 
     ''' <summary>
@@ -1418,8 +1415,8 @@ Public Class Form1
             p = Process.Start(psInfo)
             ' Standard error is read alongside, so a command that fills it does not block.
             Dim ErrorOutput As System.Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync()
-            ioStream.Write(p.StandardOutput.ReadToEnd.ToString)
-            Dim AnyError As String = ErrorOutput.Result.ToString
+            ioStream.Write(p.StandardOutput.ReadToEnd)
+            Dim AnyError As String = ErrorOutput.Result
             If Not AnyError = "" Then
                 ioStream.Write(AnyError)
                 MsgBox(AnyError, MsgBoxStyle.Critical)
@@ -1497,7 +1494,7 @@ Public Class Form1
         If Not e.Data.GetDataPresent("System.Windows.Forms.TreeNode", True) Then Exit Sub
 
         Dim MyTreeView As TreeView = CType(sender, TreeView)
-        Dim ClientPoint As Point = CType(sender, TreeView).PointToClient(New Point(e.X, e.Y))
+        Dim ClientPoint As Point = MyTreeView.PointToClient(New Point(e.X, e.Y))
         Dim DestinationNode As TreeNode = MyTreeView.GetNodeAt(ClientPoint)
         If Not MyTreeView Is DestinationNode Then
             ' Selection follows the pointer because DragDrop takes SelectedNode as the target.
@@ -1710,7 +1707,6 @@ Public Class Form1
 
             '**Imagelist
             Dim BibList1 As New System.Windows.Forms.ImageList
-            Dim taskBarResources As String() = System.Reflection.Assembly.GetExecutingAssembly.FullName.Split(New Char() {","c})
             'maincfg 
             BibList1.Images.Add(DivFunctions.GetvaltaNoIcon("new.ico").ToBitmap())
             BibList1.Images.Add(DivFunctions.GetvaltaNoIcon("open.ico").ToBitmap())
@@ -2218,16 +2214,16 @@ Public Class Form1
 
     Private Sub MenuFontSettings()
         Dim NewFont As New FontDialog
-        Dim strinit As New FontConverter
+        Dim convFont As New FontConverter
         Try
             NewFont.ShowColor = True
             NewFont.AllowScriptChange = False
-            NewFont.Font = CType(strinit.ConvertFromString(AppSettings.GetOption("def_Font", strinit.ConvertToString(New Font("Microsoft Sans Serif", 8.25F)))), Font)
+            NewFont.Font = CType(convFont.ConvertFromString(AppSettings.GetOption("def_Font", convFont.ConvertToString(New Font("Microsoft Sans Serif", 8.25F)))), Font)
             ' -16777216 is &HFF000000, opaque black.
             NewFont.Color = Color.FromArgb(CInt(AppSettings.GetOption("def_Font_Color", "-16777216")))
 
             If NewFont.ShowDialog = DialogResult.OK Then
-                AppSettings.SetOption("def_Font", strinit.ConvertToString(NewFont.Font))
+                AppSettings.SetOption("def_Font", convFont.ConvertToString(NewFont.Font))
                 AppSettings.SetOption("def_Font_Color", NewFont.Color.ToArgb)
             End If
 
@@ -2236,7 +2232,7 @@ Public Class Form1
             Exit Sub
         Finally
             NewFont = Nothing
-            strinit = Nothing
+            convFont = Nothing
         End Try
     End Sub
 
@@ -2483,22 +2479,22 @@ Public Class Form1
     ''' </summary>
     Private Sub cmTextbox(ByVal sender As Object)
         Dim mnuSender As MenuItem = CType(sender, MenuItem)
-        Dim openv As New OpenFileDialog
+        Dim ofd As New OpenFileDialog
 
-        openv.Multiselect = False
-        openv.InitialDirectory = Application.StartupPath
+        ofd.Multiselect = False
+        ofd.InitialDirectory = Application.StartupPath
         If mnuSender.Text = "%startapp=<Pfad>%" Or mnuSender.Text = "%startappandwait=<Pfad>%" Or _
          mnuSender.Text = "%startappminimized=<Pfad>%" Then
-            openv.Filter = "exe Dateien (*.exe)|*.exe|Alle Dateien (*.*)|*.*"
-            If openv.ShowDialog() = DialogResult.OK Then
-                Clipboard.SetDataObject(mnuSender.Text.Replace("<Pfad>", openv.FileName))
+            ofd.Filter = "exe Dateien (*.exe)|*.exe|Alle Dateien (*.*)|*.*"
+            If ofd.ShowDialog() = DialogResult.OK Then
+                Clipboard.SetDataObject(mnuSender.Text.Replace("<Pfad>", ofd.FileName))
             Else
                 Clipboard.SetDataObject(mnuSender.Text)
             End If
         ElseIf mnuSender.Text = "%CreateAssemblyFromFile=<Pfad>%" Then
-            openv.Filter = "VB Datei (*.vb)|*.vb"
-            If openv.ShowDialog() = DialogResult.OK Then
-                Clipboard.SetDataObject(mnuSender.Text.Replace("<Pfad>", openv.FileName))
+            ofd.Filter = "VB Datei (*.vb)|*.vb"
+            If ofd.ShowDialog() = DialogResult.OK Then
+                Clipboard.SetDataObject(mnuSender.Text.Replace("<Pfad>", ofd.FileName))
             Else
                 Clipboard.SetDataObject(mnuSender.Text)
             End If
@@ -2506,7 +2502,7 @@ Public Class Form1
             Clipboard.SetDataObject(mnuSender.Text)
         End If
 
-        openv = Nothing
+        ofd = Nothing
         TextBox1.Paste()
         mnuSender = Nothing
     End Sub
@@ -2639,11 +2635,11 @@ Public Class Form1
     End Sub
 
     Private Sub SetTextDefault()
-        Dim strinit As New FontConverter
+        Dim convFont As New FontConverter
 
-        TextBox1.Font = CType(strinit.ConvertFromString(AppSettings.GetOption("def_Font", strinit.ConvertToString(New Font("Microsoft Sans Serif", 8.25F)))), Font)
+        TextBox1.Font = CType(convFont.ConvertFromString(AppSettings.GetOption("def_Font", convFont.ConvertToString(New Font("Microsoft Sans Serif", 8.25F)))), Font)
         TextBox1.ForeColor = Color.FromArgb(CInt(AppSettings.GetOption("def_Font_Color", "-16777216")))
-        strinit = Nothing
+        convFont = Nothing
     End Sub
 
     Private Sub TextBox1_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles TextBox1.LinkClicked

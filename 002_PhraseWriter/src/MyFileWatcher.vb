@@ -15,31 +15,19 @@ Public Class MyFileWatcher
         ' With the FileName filter, only exactly "eurocut" being created or renamed raises an
         ' event. Content changes do not.
         watcher.Path = strFolder
-        ''' <summary>
-        ''' Es soll auf die Namensänderung geachtet werden
-        ''' </summary>
-        ''' <remarks></remarks>
+        ' Es soll auf die Namensänderung geachtet werden
         watcher.NotifyFilter = NotifyFilters.FileName
 
-        ''' <summary>
-        ''' Es soll nur eine bestimmmte Datei beobachtet werden
-        ''' </summary>
-        ''' <remarks></remarks>
+        ' Es soll nur eine bestimmmte Datei beobachtet werden
         watcher.Filter = "eurocut"
 
-        ''' <summary>
-        ''' Die Eventhandler zufügen
-        ''' </summary>
-        ''' <remarks></remarks>
+        ' Die Eventhandler zufügen
         AddHandler watcher.Created, AddressOf OnChanged
         ' The rename handler shows the same text as creation, so the user cannot tell the two
         ' apart.
         AddHandler watcher.Renamed, AddressOf OnRenamed
 
-        ''' <summary>
-        ''' Beobachtung einschalten
-        ''' </summary>
-        ''' <remarks></remarks>
+        ' Beobachtung einschalten
         watcher.EnableRaisingEvents = True
     End Sub
 

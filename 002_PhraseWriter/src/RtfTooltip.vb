@@ -14,15 +14,15 @@ Public Class RtfTooltip
 
     Protected Overrides ReadOnly Property CreateParams() As System.Windows.Forms.CreateParams
         Get
-            Dim two As CreateParams = MyBase.CreateParams
+            Dim cp As CreateParams = MyBase.CreateParams
 
             If Not Me.DesignMode Then
                 ' Showing the tooltip never takes focus, and it stays out of Alt+Tab. The designer
                 ' gets the plain window.
-                two.ExStyle = two.ExStyle Or CInt(WS_EX_NOACTIVATE Or WS_EX_TOPMOST Or WS_EX_TOOLWINDOW)
+                cp.ExStyle = cp.ExStyle Or WS_EX_NOACTIVATE Or WS_EX_TOPMOST Or WS_EX_TOOLWINDOW
             End If
 
-            Return Two
+            Return cp
         End Get
     End Property
 End Class

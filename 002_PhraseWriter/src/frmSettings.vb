@@ -79,13 +79,13 @@ Public Class frmSettings
     Private Function GetAvailableResFiles() As String()
         Try
             Dim applicationresfiles() As String = Directory.GetFiles(Application.StartupPath, "PhraseWriter.*.resources")
-            Dim i As Object = 0
+            Dim i As Integer = 0
             Dim FileName, Item As String
             For Each Item In applicationresfiles
                 FileName = Path.GetFileNameWithoutExtension(Item)
                 ' The part before the first dot is dropped and the array is overwritten in place,
                 ' so "PhraseWriter.de.resources" becomes "de".
-                applicationresfiles(CType(i, Integer)) = FileName.Remove(0, FileName.IndexOf(".") + 1)
+                applicationresfiles(i) = FileName.Remove(0, FileName.IndexOf(".") + 1)
                 i += 1
             Next
             Return applicationresfiles
