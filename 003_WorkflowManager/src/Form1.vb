@@ -107,7 +107,7 @@ Public Class Form1
     Dim CurrentDisplayType As DisplayType = DisplayType.None
     Dim CurrentSkinPos As SkinPosition = SkinPosition.Top
     Dim bCloseApp As Boolean = False
-    Dim iGetStateFnct As Object
+    Dim objEcApp As Object
     Dim EnumChild As New EnumChildProcDelegate(AddressOf EnumChildProc)
     Dim bEc6IsClosed As Boolean = False
 
@@ -183,9 +183,9 @@ Public Class Form1
         ParseBodyTag(hDoc.body.outerHTML)
 
         Dim sArguments As String() = System.Environment.GetCommandLineArgs()
-        Dim value As Integer
-        For value = 0 To sArguments.Length - 1
-            If sArguments(value).ToLower = "parenthwnd" Then ParentHwnd = New IntPtr(CType(sArguments(value + 1), Integer))
+        Dim i As Integer
+        For i = 0 To sArguments.Length - 1
+            If sArguments(i).ToLower = "parenthwnd" Then ParentHwnd = New IntPtr(CType(sArguments(i + 1), Integer))
         Next
 
         Application.DoEvents()
@@ -402,16 +402,16 @@ Continue2:
         Dim myIdSplit As String()
 
         If Not ParentHwnd.Equals(IntPtr.Zero) And bCloseApp = False Then
-            If iGetStateFnct Is Nothing Then iGetStateFnct = CreateObject("EuroCut.EcApp")
+            If objEcApp Is Nothing Then objEcApp = CreateObject("EuroCut.EcApp")
             If fnct = "1" Then
                 myString = ""
                 myIdSplit = ID.Split(";")
                 For Each sID As String In myIdSplit
-                    myString = myString & CallByName(iGetStateFnct, "GetState", CallType.Method, fnct, sID) & ","
+                    myString = myString & CallByName(objEcApp, "GetState", CallType.Method, fnct, sID) & ","
                 Next
                 If myString.Length > 1 Then myString = myString.Remove(myString.Length - 1, 1)
             Else
-                myString = CallByName(iGetStateFnct, "GetState", CallType.Method, fnct, ID)
+                myString = CallByName(objEcApp, "GetState", CallType.Method, fnct, ID)
             End If
         End If
 
@@ -444,8 +444,7 @@ Continue2:
 
 
     Private Sub CallFnct(ByVal fnct As String)
-        Dim mybla As String = fnct
-        Dim myFctSplit As String() = mybla.Split(";")
+        Dim myFctSplit As String() = fnct.Split(";")
         Dim strParamSplit As String() = myFctSplit(1).Split(",")
         If strParamSplit.Length = 1 And strParamSplit(0) = "" Then strParamSplit = Nothing
         ' Only the public methods that Form1 declares itself are the page's to call.
@@ -465,10 +464,9 @@ Continue2:
     End Sub
 
     Private Sub SetChildRectangle(ByVal nRec As Rectangle)
-        Dim returnVal As Boolean
         Dim style As Integer
         If Not ParentHwnd.Equals(IntPtr.Zero) Then
-            returnVal = SetWindowPos(ParentHwnd, 0, nRec.X, nRec.Y, nRec.Width, nRec.Height, SWP_NOACTIVATE)
+            SetWindowPos(ParentHwnd, HWND_TOP, nRec.X, nRec.Y, nRec.Width, nRec.Height, SWP_NOACTIVATE)
             style = GetWindowLong(ParentHwnd, GWL_STYLE)
             If (style And WS_THICKFRAME) Then
                 SetWindowLong(ParentHwnd, GWL_STYLE, (style And Not (WS_THICKFRAME Or WS_BORDER)))
@@ -478,10 +476,7 @@ Continue2:
 
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         If Not ParentHwnd.Equals(IntPtr.Zero) And CurrentDisplayType = DisplayType.Parent Then
-            Dim rv As Integer
-            Dim iRes As IntPtr
-            rv = WM_CLOSE
-            iRes = PostMessage(ParentHwnd, rv, 0, 0)
+            PostMessage(ParentHwnd, WM_CLOSE, 0, 0)
             EnumChildWindows(Me.Handle, EnumChild, 0)
             If bEc6IsClosed = False Then e.Cancel = True
         End If
@@ -514,9 +509,9 @@ Continue2:
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         If m.Msg = MsgAlmebexClosed Then
-            If Not iGetStateFnct Is Nothing Then
-                If System.Runtime.InteropServices.Marshal.IsComObject(iGetStateFnct) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(iGetStateFnct)
-                iGetStateFnct = Nothing
+            If Not objEcApp Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(objEcApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(objEcApp)
+                objEcApp = Nothing
             End If
             CloseApplication()
         Else
@@ -578,7 +573,7 @@ Continue2:
             uItem = New UltimateMenuItem(CType(g.Current, System.IO.DirectoryInfo).Name, CType(g.Current, System.IO.DirectoryInfo).Name, objIcon, Nothing, Shortcut.None)
             InsertPalSubMenues(uItem.MenuItems, CType(g.Current, System.IO.DirectoryInfo).FullName)
             InsertPalFiles(uItem.MenuItems, CType(g.Current, System.IO.DirectoryInfo).FullName)
-            Item.Add(CType(uItem, Windows.Forms.MenuItem))
+            Item.Add(uItem)
         End While
     End Sub
 
@@ -600,7 +595,7 @@ Continue2:
             uItem.Text = System.IO.Path.GetFileNameWithoutExtension(uItem.Text)
             uItem.Tag = CType(g.Current, System.IO.FileInfo).FullName
 
-            item.Add(CType(uItem, Windows.Forms.MenuItem))
+            item.Add(uItem)
         End While
 
     End Function
@@ -638,7 +633,7 @@ Continue2:
                     .BackColor = Color.White
                     .CheckedMenuItemBackColor = SystemColors.Control
                     .CheckedMenuItemBorderColor = SystemColors.Control
-                    .CheckedMenuItemDisabledBackColor = Color.FromArgb(CType(197, Integer), CType(194, Integer), CType(184, Integer))
+                    .CheckedMenuItemDisabledBackColor = Color.FromArgb(197, 194, 184)
                     .CheckedMenuItemIconShadowColor = Color.Gray
                     .CheckedMenuItemStyle = UltimateMenuItem.CheckedMenuStyles.CheckedItemDefault
                     .CheckedMenuItemTickMarkColor = SystemColors.Control
@@ -674,9 +669,9 @@ Continue2:
 
     Public Sub DrawMenu(ByVal MenuItems As String)
         ctxWorkflow.MenuItems.Clear()
-        Dim myEnum As String() = MenuItems.Split("&")
+        Dim strItems As String() = MenuItems.Split("&")
         Dim uFile As UltimateMenuItem
-        For Each menu As String In myEnum
+        For Each menu As String In strItems
             Dim strItem As String() = menu.Split(":")
             uFile = New UltimateMenuItem(strItem(0), strItem(0), Nothing, AddressOf ctxWorkflow_Click, Shortcut.None)
             If strItem.Length = 1 Then
@@ -688,7 +683,7 @@ Continue2:
         Next
 
         SetMenuStyle(ctxWorkflow.MenuItems)
-        ctxWorkflow.Show(Me, PointToClient(New Point(Form1.MousePosition.X, Form1.MousePosition.Y)))
+        ctxWorkflow.Show(Me, PointToClient(Form1.MousePosition))
     End Sub
 
     Public Sub MaxWindow()
@@ -736,7 +731,7 @@ Continue2:
 
     Public Sub GetProfiles()
         InitProfilesMenue()
-        ctxProfiles.Show(Me, PointToClient(New Point(Form1.MousePosition.X, Form1.MousePosition.Y)))
+        ctxProfiles.Show(Me, PointToClient(Form1.MousePosition))
     End Sub
 
     Public Sub GetFiles(ByVal Path As String, ByVal Filter As String)
@@ -770,7 +765,7 @@ Continue2:
     Public Sub GetPalette(ByVal Profile As String)
         Dim sPath As String = System.IO.Path.Combine(strProfilesPath, Profile)
         InitPalMenue(sPath)
-        ctxPal.Show(Me, PointToClient(New Point(Form1.MousePosition.X, Form1.MousePosition.Y)))
+        ctxPal.Show(Me, PointToClient(Form1.MousePosition))
     End Sub
 
     Public Sub GetProgramVersion()
