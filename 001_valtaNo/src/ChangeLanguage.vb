@@ -84,10 +84,10 @@ Public Class ChangeLanguage
     Private Sub EnumMenue(ByVal MyMenue As Menu.MenuItemCollection)
         Dim m As PelleLia.MenuItem
         Dim nt As String
-        Dim myEnumenrator As IEnumerator = MyMenue.GetEnumerator
-        Do While myEnumenrator.MoveNext
-            If TypeOf myEnumenrator.Current Is PelleLia.MenuItem Then
-                m = CType(myEnumenrator.Current, PelleLia.MenuItem)
+        Dim myEnumerator As IEnumerator = MyMenue.GetEnumerator
+        Do While myEnumerator.MoveNext
+            If TypeOf myEnumerator.Current Is PelleLia.MenuItem Then
+                m = CType(myEnumerator.Current, PelleLia.MenuItem)
                 ' Unnamed items keep their text, but their submenus are still walked.
                 If Not m.Name Is Nothing Then
                     nt = SearchResString(m.Name & ".text", "")
@@ -95,8 +95,8 @@ Public Class ChangeLanguage
                     If Not nt = "" Then m.Text = nt : m.OwnerDraw = False : m.OwnerDraw = True
                 End If
                 EnumMenue(m.MenuItems)
-            ElseIf TypeOf myEnumenrator.Current Is UltimateMenuItem Then
-                Dim tmpMenu As UltimateMenuItem = CType(myEnumenrator.Current, UltimateMenuItem)
+            ElseIf TypeOf myEnumerator.Current Is UltimateMenuItem Then
+                Dim tmpMenu As UltimateMenuItem = CType(myEnumerator.Current, UltimateMenuItem)
                 If Not tmpMenu.Name Is Nothing Then
                     nt = SearchResString(tmpMenu.Name & ".text", "")
                     If Not nt = "" Then tmpMenu.Text = nt : tmpMenu.OwnerDraw = False : tmpMenu.OwnerDraw = True
@@ -104,7 +104,7 @@ Public Class ChangeLanguage
                 EnumMenue(tmpMenu.MenuItems)
             End If
         Loop
-        myEnumenrator = Nothing
+        myEnumerator = Nothing
     End Sub
 
     Private Sub EnumToolbar(ByVal MyToolbar As System.Windows.Forms.ToolBar.ToolBarButtonCollection)

@@ -102,10 +102,9 @@ Public Class DivFunctions
     End Function
 
     Public Shared Function GetMousePos() As Point
-        Dim lngResult As Long
         Dim udtCoord As POINTAPI
         Dim disCoord As Point
-        lngResult = GetCursorPos(udtCoord)
+        GetCursorPos(udtCoord)
         disCoord.X = udtCoord.x
         disCoord.Y = udtCoord.y
         Return disCoord

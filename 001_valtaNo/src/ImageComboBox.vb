@@ -17,7 +17,6 @@ Public Class ImageComboBox
         e.DrawBackground()
         e.DrawFocusRectangle()
         Dim myComboBoxItem As ComboBoxIconItem = New ComboBoxIconItem
-        Dim myOriginalIconSize As Size = New Size
         Dim rRectangle As New Rectangle
         rRectangle = e.Bounds
         'Code in Try block in case items collection contains non-ComboBoxIconItem objects
@@ -25,10 +24,6 @@ Public Class ImageComboBox
             ' A non-ComboBoxIconItem throws InvalidCastException, as does index -1, and the Catch
             ' then draws plain text.
             myComboBoxItem = DirectCast(Items(e.Index), ComboBoxIconItem)
-            If Not myComboBoxItem.Image Is Nothing Then
-                myOriginalIconSize = myComboBoxItem.Image.Size
-            End If
-
             If Not myComboBoxItem.Image Is Nothing Then
                 ' The height is the item height minus 2, and it is drawn at +1, which leaves a 1
                 ' pixel margin above and below.
