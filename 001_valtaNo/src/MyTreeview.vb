@@ -39,10 +39,7 @@ Public Class MyTreeViewFunc
 
             g.Serialize(s, Data) : s.Close() ' Daten komprimieren
 
-            If File.Exists(Pfad) Then ' Wenn bereits eine Datei vorhanden ist, dann
-                File.Delete(Pfad) ' löschen
-            End If
-            File.WriteAllBytes(Pfad, s.ToArray()) ' und in Datei speichern
+            File.WriteAllBytes(Pfad, s.ToArray()) ' und in Datei speichern; eine vorhandene wird überschrieben
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
             ErrorLog.WriteDLLError = ex.ToString
